@@ -1,0 +1,11 @@
+Imports Dalletro.Forms.Widgets.Widgets.Ribbon
+
+Friend NotInheritable Class StatusBarButtonGroupDesigner : Inherits ToolBarDesigner2
+
+    Public Overrides ReadOnly Property ProposedChildTypes() As System.Type()
+        Get
+            ' Replaces the inherited toolbar child types; only StatusBarButton is offered.
+            Return {GetType(StatusBarButton)}
+        End Get
+    End Property
+End Class
