@@ -10,10 +10,10 @@ Imports System.Windows.Forms.Design
 
 ''' <summary>
 ''' Concrete surface that is edited by HostSurfaceDesigner and licensed through
-''' HostSurfaceLicenseProvider.
+''' ProductLicenseProvider.
 ''' </summary>
 <Designer(GetType(Design.HostSurfaceDesigner))>
-<System.ComponentModel.LicenseProvider(GetType(HostSurfaceLicenseProvider))>
+<System.ComponentModel.LicenseProvider(GetType(ProductLicenseProvider))>
 Public Class HostSurface
 	Inherits HostSurfaceBase
 

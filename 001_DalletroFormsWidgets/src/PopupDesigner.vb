@@ -254,7 +254,7 @@ Friend Class PopupDesigner
                 End If
             Else
                 If Not Me.IsAncestor(_hostPopup, primary) AndAlso
-                    Not ToolkitManager.GetInstance().PopupManager.IsInPopupChain(DirectCast(Me.oWidget, Popup), primary) Then
+                    Not ToolkitManager.GetInstance().PopupManager.ComparePopupOrder(DirectCast(Me.oWidget, Popup), primary) Then
                     Me.HidePopup()
                 End If
             End If

@@ -35,7 +35,7 @@ Friend Class ProductLicense
 
     Private Shared _instance As ProductLicense
 
-    Private m_eval As EvaluationManager
+    Private m_eval As TrialLicense
     Private Sub New()
     End Sub
     Public Shared Function GetInstance() As ProductLicense
@@ -133,15 +133,15 @@ Friend Class ProductLicense
     End Function
 
     ''' <summary>
-    ''' Only a verified signature gives Licensed. Otherwise a new EvaluationManager decides between
+    ''' Only a verified signature gives Licensed. Otherwise a new TrialLicense decides between
     ''' TrialExpired and Trial.
     ''' </summary>
     Public Sub UpdateStatus()
         If Me.VerifySignature() Then
             Me.status = LicensingStatus.Licensed
         Else
-            Dim e As New EvaluationManager()
-            If e.EvaluationOver Then
+            Dim e As New TrialLicense()
+            If e.IsTrialExpired Then
                 Me.status = LicensingStatus.TrialExpired
             Else
                 Me.status = LicensingStatus.Trial

@@ -64,6 +64,15 @@ Partial Friend Class ScrollArrowGlyph
         End Get
     End Property
 
+    ''' <summary>
+    ''' The arrows are shown while the status bar is selected in the designer.
+    ''' </summary>
+    Private Function ShowsDesignerOverlay() As Boolean
+        If Me.Widget.Site Is Nothing Then Return False
+        Dim oSelection As System.ComponentModel.Design.ISelectionService = TryCast(Me.Widget.Site.GetService(GetType(System.ComponentModel.Design.ISelectionService)), System.ComponentModel.Design.ISelectionService)
+        Return oSelection IsNot Nothing AndAlso oSelection.GetComponentSelected(Me.Widget)
+    End Function
+
     Public Overrides Function GetHitTest(ByVal cursor As Point) As Cursor
         ' Returning Nothing means the point is not a hit on this glyph, so the arrow only reacts
         ' while ShowsDesignerOverlay is True.

@@ -3,7 +3,6 @@ Imports System.Drawing
 Imports System.ComponentModel
 Imports System.Windows.Forms.Design.Behavior
 Imports System.Windows.Forms.Design
-Imports System.Windows.Forms
 Imports Dalletro.Forms.Widgets.Widgets
 Imports Dalletro.Forms.Widgets.Widgets.Ribbon
 

@@ -28,7 +28,12 @@ Friend Module StringDecryptor
         If oReader Is Nothing Then
             oExecuting = Assembly.GetExecutingAssembly()
             oCalling = Assembly.GetCallingAssembly()
-            oReader = New BinaryReader(oExecuting.GetManifestResourceStream(ChrW(&H2007) & ChrW(&H2003) & ChrW(&H2001) & ChrW(&H2007) & ChrW(&H200B) & ChrW(&H2000) & ChrW(&H2000) & ChrW(&H200B) & ChrW(&H2004) & ChrW(&H200A) & ChrW(&H2008)))
+            Dim oStream As Stream = oExecuting.GetManifestResourceStream(ChrW(&H2007) & ChrW(&H2003) & ChrW(&H2001) & ChrW(&H2007) & ChrW(&H200B) & ChrW(&H2000) & ChrW(&H2000) & ChrW(&H200B) & ChrW(&H2004) & ChrW(&H200A) & ChrW(&H2008))
+            ' Without the resource there is no string to read.
+            If oStream Is Nothing Then
+                Return String.Empty
+            End If
+            oReader = New BinaryReader(oStream)
             iHeader = oReader.ReadInt16() Xor -4107S
             If iHeader = 0 Then
                 iFixedKeyLength = oReader.ReadInt16() Xor -28003S

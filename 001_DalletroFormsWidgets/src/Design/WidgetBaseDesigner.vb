@@ -455,6 +455,15 @@ Namespace Design
 			oComponentChangeService.OnComponentChanged(oObj, oMember, oOldValue, oNewValue)
 		End Sub
 
+		''' <summary>
+		''' Records the press point that a later move measures the drag from; in tab-order mode the
+		''' click numbers the widget.
+		''' </summary>
+		Protected Friend Overridable Sub OnMouseDown(ByVal oPt As Point)
+			oLastMousePoint = oPt
+			ManageTabOrder()
+		End Sub
+
 		Protected Friend Overridable Sub OnMouseUp()
 		End Sub
 

@@ -105,7 +105,7 @@ Namespace Rendering
         ''' <param name="g">A System.Drawing.Graphics object.</param>
         ''' <param name="oQat">The Quick Accces ToolBar Widget.</param>
         ''' <remarks>This method is called to draw Quick Access Toolbar background.</remarks>
-        Sub DrawQatBackground(ByVal g As System.Drawing.Graphics, ByVal oQat As Ribbon.QAT)
+        Sub DrawQatBackground(ByVal g As System.Drawing.Graphics, ByVal oQat As QAT)
 
         ''' <summary>
         ''' Background half for a ButtonGroup; its foreground is drawn by the next member.
@@ -120,7 +120,7 @@ Namespace Rendering
         ''' <summary>
         ''' Draws background of the gallery group.
         ''' </summary>
-        Sub DrawRibbonGroupGalleryBackground(ByVal g As System.Drawing.Graphics, ByVal oGallery As Ribbon.RibbonGroupGallery)
+        Sub DrawRibbonGroupGalleryBackground(ByVal g As System.Drawing.Graphics, ByVal oGallery As RibbonGroupGallery)
 
         ''' <summary>
         ''' Draws background of ribbon text widget.
@@ -144,7 +144,7 @@ Namespace Rendering
         ''' <param name="g">A System.Drawing.Graphics object.</param>
         ''' <param name="oMenu">The application's menu.</param>
         ''' <remarks>This method is called to draw background of the application's menu.</remarks>
-        Sub DrawApplicationMenuBackground(ByVal g As System.Drawing.Graphics, ByVal oMenu As Ribbon.ApplicationMenu)
+        Sub DrawApplicationMenuBackground(ByVal g As System.Drawing.Graphics, ByVal oMenu As ApplicationMenu)
 
         ''' <summary>
         ''' Draws background of the application's menu heading.
@@ -211,7 +211,7 @@ Namespace Rendering
         ''' <summary>
         ''' Gallery buttons have their own background, distinct from DrawButtonBackground.
         ''' </summary>
-        Sub DrawGalleryButtonBackground(ByVal g As System.Drawing.Graphics, ByVal oButton As Ribbon.GalleryButton)
+        Sub DrawGalleryButtonBackground(ByVal g As System.Drawing.Graphics, ByVal oButton As GalleryButton)
 
         ''' <summary>
         ''' Draws trackbar button's background.

@@ -112,7 +112,7 @@ Partial Public Class Trendy
         ' The parent container must be a RibbonTabBar, or the cast fails. From Small upward,
         ' SizingMode gives left-aligned text in bounds shrunk 3 px per side and 1 px more on the
         ' right, so a width of 60 leaves 53. Smaller modes center the text in the full bounds.
-        If CType(oButton.ParentContainer, RibbonTabBar).SizingMode >= Widgets.Ribbon.PageSwitcherSizingMode.Small Then
+        If CType(oButton.ParentContainer, RibbonTabBar).SizingMode >= RibbonTabBarSizingMode.ReducePadding Then
             rcButton = oButton.Bounds
             rcButton.Inflate(-3, 0)
             rcButton.Width -= 1

@@ -83,7 +83,7 @@ Namespace Widgets
             ' release, so it fires once either way.
             If IsInheritedEnabled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
                 If bRaiseClickOnMouseDown Then
-                    OnClick()
+                    PerformClick()
                 End If
 
                 OnStateChangedInternal(WidgetState.Pressed)
@@ -102,7 +102,7 @@ Namespace Widgets
                 ' Click on release fires only if the pointer is still over the widget, so dragging
                 ' off before releasing cancels it.
                 If Not bRaiseClickOnMouseDown AndAlso GetHitTestTranslated(New Point(e.X, e.Y)) Then
-                    OnClick()
+                    PerformClick()
                 End If
             End If
         End Sub

@@ -144,7 +144,7 @@ Namespace Widgets
             Return Not oUncheckedImage Is Nothing
         End Function
 
-        Friend Overrides Function GetKeyTipPosition() As Rectangle
+        Friend Overrides Function GetQuickAccessKeyBounds() As Rectangle
             ' The key tip is the text width plus 2 px, 16 px tall and vertically centred, with its
             ' left edge at the check box centre. Example: top 10, height 24 gives a tip top of 10
             ' + 12 - 8 = 14.
@@ -193,6 +193,18 @@ Namespace Widgets
 
             Return New Size(textSize.Width + oCheckRect.Width + 3, Math.Max(textSize.Height, oCheckRect.Height + oPadding.Vertical + oMargin.Vertical))
         End Function
+
+        ''' <summary>
+        ''' Places the box at the left of the bounds without padding, centred vertically: 13x13
+        ''' when drawn, or the size of the largest state image in image mode.
+        ''' </summary>
+        Private Sub FigureOutCheckRect()
+            Dim oSize As Size = New Size(13, 13)
+            If bUseImages AndAlso (hasIndeterminate() OrElse hasChecked() OrElse hasUnchecked()) Then
+                oSize = getImagesSize()
+            End If
+            oCheckRect = New Rectangle(oBoundsWithoutPadding.Left, CInt(oBoundsWithoutPadding.Top + (oBoundsWithoutPadding.Height - oSize.Height) / 2), oSize.Width, oSize.Height)
+        End Sub
 
         Protected Sub DrawCheckBox(ByVal e As PaintWidgetArgs)
             ' In image mode, a state whose image is unset draws no box at all.

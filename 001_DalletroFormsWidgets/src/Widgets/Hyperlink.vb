@@ -105,7 +105,7 @@ Namespace Widgets
 
       ' Click fires on press, not release, and only for the left button.
       If e.Button = MouseButtons.Left Then
-        FireClick()
+        PerformClick()
       End If
     End Sub
   End Class

@@ -218,18 +218,18 @@ Namespace Widgets
       End If
 
       If Not String.IsNullOrEmpty(oRibbon.AppButton.QuickAccessKey) Then
-        Add(New KeyTip(CType(oRibbon.AppButton, WidgetBase).GetKeyTipBounds(), oRibbon.AppButton.Enabled, oRibbon.AppButton.QuickAccessKey, oRibbon.AppButton))
+        Add(New KeyTip(CType(oRibbon.AppButton, WidgetBase).GetQuickAccessKeyBounds(), oRibbon.AppButton.Enabled, oRibbon.AppButton.QuickAccessKey, oRibbon.AppButton))
       End If
 
       For Each qatWidget As WidgetBase In oRibbon.Qat.Children
         If Not String.IsNullOrEmpty(qatWidget.QuickAccessKey) Then
-          Add(New KeyTip(qatWidget.GetKeyTipBounds(), qatWidget.Enabled, qatWidget.QuickAccessKey, qatWidget))
+          Add(New KeyTip(qatWidget.GetQuickAccessKeyBounds(), qatWidget.Enabled, qatWidget.QuickAccessKey, qatWidget))
         End If
       Next
 
-      For Each tabWidget As WidgetBase In oRibbon.TabBar.ToArray()
+      For Each tabWidget As WidgetBase In oRibbon.TabBar.GetTabButtons()
         If Not String.IsNullOrEmpty(tabWidget.QuickAccessKey) Then
-          Add(New KeyTip(tabWidget.GetKeyTipBounds(), tabWidget.Enabled, tabWidget.QuickAccessKey, tabWidget))
+          Add(New KeyTip(tabWidget.GetQuickAccessKeyBounds(), tabWidget.Enabled, tabWidget.QuickAccessKey, tabWidget))
         End If
       Next
     End Sub
@@ -275,10 +275,10 @@ Namespace Widgets
         If Not String.IsNullOrEmpty(child.QuickAccessKey) Then
           If TypeOf child Is RibbonGroup Then
             If CType(child, RibbonGroup).DisplayMode = RibbonGroupDisplayMode.Collapsed Then
-              Add(New KeyTip(AdjustKeyTipBounds(child.GetKeyTipBounds(), child, oParent), child.Enabled, child.QuickAccessKey, child))
+              Add(New KeyTip(AdjustKeyTipBounds(child.GetQuickAccessKeyBounds(), child, oParent), child.Enabled, child.QuickAccessKey, child))
             End If
           Else
-            Add(New KeyTip(AdjustKeyTipBounds(child.GetKeyTipBounds(), child, oParent), child.Enabled, child.QuickAccessKey, child))
+            Add(New KeyTip(AdjustKeyTipBounds(child.GetQuickAccessKeyBounds(), child, oParent), child.Enabled, child.QuickAccessKey, child))
           End If
         End If
 

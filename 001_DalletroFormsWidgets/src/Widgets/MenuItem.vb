@@ -172,11 +172,11 @@ Public Class MenuItem
         If (Me.Checked = True) Then
             Using oFillingBrush As New SolidBrush(Color.FromArgb(255, 227, 149))
                 e.Graphics.FillPolygon(oFillingBrush, _
-                     oCheckBounds.GetOnePixRoundedPolygon)
+                     DrawingHelpers.GetOnePixRoundedPolygon(oCheckBounds))
             End Using
 
             e.Graphics.DrawPolygon(Pens.Orange, _
-                     oCheckBounds.GetOnePixRoundedPolygon)
+                     DrawingHelpers.GetOnePixRoundedPolygon(oCheckBounds))
 
             ' Anti-aliasing is switched on only for the tick and set back to HighSpeed afterwards,
             ' because the same Graphics draws the rest of the item.
@@ -215,7 +215,7 @@ Public Class MenuItem
         End If
 
         If oImage IsNot Nothing Then
-            e.Graphics.DrawImage(oImage, _
+            DrawingHelpers.DrawImage(e.Graphics, oImage, _
                     New Rectangle(oBounds.Left + 3, oBounds.Top + 3, 16, 16), _
                     ContentAlignment.TopLeft, Me.bEnabled)
         End If
@@ -224,9 +224,9 @@ Public Class MenuItem
 		If oPopup IsNot Nothing Then
 			Using oBrush As New SolidBrush(e.Renderer.DarkForeColor)
 				' The arrow is centred vertically, 8 pixels in from the right edge.
-				e.Graphics.DrawGlyph(oBrush, _
+				DrawingHelpers.DrawGlyph(e.Graphics, oBrush, _
 						New Point(oBounds.Right - 8, CInt(oBounds.Top + oBounds.Height / 2)), _
-						GlyphType.RightArrow)
+						DrawingHelpers.GlyphType.RightArrow)
 			End Using
 		End If
 	End Sub

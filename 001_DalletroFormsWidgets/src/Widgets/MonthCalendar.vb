@@ -95,6 +95,38 @@ Partial Public Class MonthCalendar
 		End Get
 	End Property
 
+	''' <summary>
+	''' Places the header strip, its arrows and month line, the day grid and the today link, then
+	''' fills the grid for the month shown. All rectangles are in the container's coordinates.
+	''' </summary>
+	Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+		MyBase.InternalLayout(g)
+		monthHeaderRect = New Rectangle(oBounds.Left, oBounds.Top, oBounds.Width, 30)
+		prevMonth.SetBoundsCore(4, 7, 16, 16, BoundsSpecified.All)
+		nextMonth.SetBoundsCore(oBounds.Width - 20, 7, 16, 16, BoundsSpecified.All)
+		monthYearLine.SetBoundsCore(22, 5, oBounds.Width - 44, 20, BoundsSpecified.All)
+		todayLink.SetBoundsCore(1, oBounds.Height - 17, oBounds.Width - 2, 16, BoundsSpecified.All)
+		' Six weeks of 24 x 18 cells below the 16-pixel row of day names.
+		contentRect = New Rectangle(oBounds.Left + 1, oBounds.Top + 46, 7 * 24, 6 * 18)
+		RaiseDatePopupAutoFill(dateSelected)
+	End Sub
+
+	''' <summary>
+	''' Shows the month of dMonth: the month line names it and the grid holds six weeks of days
+	''' from the culture's first weekday.
+	''' </summary>
+	Private Sub RaiseDatePopupAutoFill(ByVal dMonth As DateTime)
+		monthYearLine.Text = dMonth.ToString("MMMM yyyy")
+		dayCells.Clear()
+		Dim dDay As DateTime = GetFirstDayOfWeek(dMonth)
+		For iRow As Integer = 0 To 5
+			For iColumn As Integer = 0 To 6
+				dayCells.Add(New MonthCalendarDay(dDay, New Rectangle(contentRect.Left + iColumn * 24, contentRect.Top + iRow * 18, 24, 18), dDay.Month = dMonth.Month))
+				dDay = dDay.AddDays(1)
+			Next
+		Next
+	End Sub
+
 	Private Sub OnClickToday(e As Object, g As EventArgs)
 		dateSelected = Now.Date
 		RaiseDatePopupAutoFill(dateSelected)

@@ -26,7 +26,7 @@ Namespace Widgets
     ''' <seealso cref="Dalletro.Forms.Widgets.Widgets.Popup"></seealso>
     ''' <seealso cref="HostSurfaceBase"></seealso>
     <Designer(GetType(Design.PopupSurfaceDesigner))> _
-    <System.ComponentModel.LicenseProvider(GetType(SurfaceLicenseProvider))> _
+    <System.ComponentModel.LicenseProvider(GetType(ProductLicenseProvider))> _
     <ToolboxItem(False)> _
     Public Class PopupHostSurface
         Inherits HostSurfaceBase
@@ -592,15 +592,15 @@ Namespace Widgets
             ' control still receives them after the popups close.
             Select Case m.Msg
                 'any mouse click should hide the popups
-                Case WM_LBUTTONDOWN, WM_RBUTTONDOWN, WM_MBUTTONDOWN, WM_NCLBUTTONDOWN, WM_NCMBUTTONDOWN, WM_NCRBUTTONDOWN
+                Case Win32.WM_LBUTTONDOWN, Win32.WM_RBUTTONDOWN, Win32.WM_MBUTTONDOWN, Win32.WM_NCLBUTTONDOWN, Win32.WM_NCMBUTTONDOWN, Win32.WM_NCRBUTTONDOWN
                     DoHideChildPopupHostSurfaces()
-                Case WM_MOUSEWHEEL
+                Case Win32.WM_MOUSEWHEEL
                     ' The wheel goes to the popup under the cursor and is not swallowed.
                     Dim oElem As PopupHostSurface = GetPopupHostSurfaceAtPosition(Cursor.Position)
                     If Not oElem Is Nothing AndAlso Not oElem.MainContainer Is Nothing Then
                         CType(oElem.MainContainer, ContainerBase).OnMouseWheel(New MouseEventArgs(MouseButtons.None, 0, Cursor.Position.X, Cursor.Position.Y, m.WParam.ToInt32))
                     End If
-                Case WM_KEYDOWN, WM_SYSKEYDOWN
+                Case Win32.WM_KEYDOWN, Win32.WM_SYSKEYDOWN
                     ' The virtual key is combined with the current modifier state before testing.
                     Dim mkeys As Keys = CType(CInt(m.WParam) Or CInt(Control.ModifierKeys), Keys)
 

@@ -15,6 +15,15 @@ Namespace Widgets
 		''' </summary>
 		Protected oScrollBar As ScrollBarBase
 
+		''' <summary>
+		''' Initializes a new instance of the ScrollBarButton class.
+		''' </summary>
+		''' <param name="_ScrollBar">The scroll bar containing the button.</param>
+		''' <param name="_Type">The glyph of the button.</param>
+		Public Sub New(ByVal _ScrollBar As ScrollBarBase, ByVal _Type As GlyphButtonType)
+			MyBase.New(_Type)
+			oScrollBar = _ScrollBar
+		End Sub
 
 		''' <summary>
 		''' Gets or sets a boolean value specifying if the border of the button needs to be shown.

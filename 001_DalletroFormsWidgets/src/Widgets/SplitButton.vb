@@ -208,7 +208,7 @@ Namespace Widgets
 		''' </summary>
 		Public Overrides Sub QuickActivate()
 			' The accelerator key acts as a plain click and does not open the popup.
-			Me.OnClick()
+			Me.PerformClick()
 		End Sub
 
 		''' <summary>

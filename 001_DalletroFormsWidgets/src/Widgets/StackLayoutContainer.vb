@@ -7,7 +7,7 @@ Namespace Widgets
 	''' A StackLayoutContainer is the most primary container widget allowing to hold properly 
 	''' other widgets. Widgets are stacked vertically in only one column.
 	''' </summary>
-	<Widget(True), Designer(GetType(StackLayoutContainerDesigner))> _
+	<Widget(True), Designer(GetType(StackLayoutDesigner))> _
 	Public Class StackLayoutContainer
 		Inherits ContainerBase
 

@@ -164,8 +164,8 @@ Namespace Widgets
 			MyBase.OnPreRender()
 			' Registers before rendering so the surface can ask Redirect about non-client hits.
 			' The Contains check keeps a single registration across repeated renders.
-			If oSurface IsNot Nothing AndAlso Not oSurface.NcMessageRedirectors.Contains(Me) Then
-				oSurface.NcMessageRedirectors.Add(Me)
+			If oSurface IsNot Nothing AndAlso Not oSurface.GetNcMessageRedirections().Contains(Me) Then
+				oSurface.GetNcMessageRedirections().Add(Me)
 			End If
 		End Sub
 
@@ -177,8 +177,8 @@ Namespace Widgets
 			MyBase.OnPostRender()
 			' Unregisters after rendering, so the surface stops forwarding hits once rendering
 			' ends.
-			If oSurface IsNot Nothing AndAlso oSurface.NcMessageRedirectors.Contains(Me) Then
-				oSurface.NcMessageRedirectors.Remove(Me)
+			If oSurface IsNot Nothing AndAlso oSurface.GetNcMessageRedirections().Contains(Me) Then
+				oSurface.GetNcMessageRedirections().Remove(Me)
 			End If
 		End Sub
 

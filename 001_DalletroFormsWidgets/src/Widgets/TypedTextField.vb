@@ -32,13 +32,13 @@ Namespace Widgets
             ' returns here without reaching the base class, so it is never inserted. Only the
             ' first character of each culture string is compared.
             If Char.IsDigit(e.KeyChar) = False Then
-                If e.KeyChar <> Me.sDecimalSeparator.ToCharArray(0) AndAlso e.KeyChar <> "8"c AndAlso e.KeyChar <> Me.sNegativeSign.ToCharArray(0) Then
+                If e.KeyChar <> Me.sDecimalSeparator.ToCharArray()(0) AndAlso e.KeyChar <> "8"c AndAlso e.KeyChar <> Me.sNegativeSign.ToCharArray()(0) Then
                     Exit Sub
                 End If
             End If
 
             'Si on tappe - alors on le place uniquement a la position 0
-            If e.KeyChar = Me.sNegativeSign.ToCharArray(0) AndAlso Me.oCaret.Position = 0 Then
+            If e.KeyChar = Me.sNegativeSign.ToCharArray()(0) AndAlso Me.oCaret.Position = 0 Then
                 Dim sTextWithoutSelection As String = Me.GetTextWithoutSelection
                 'check if there is already a minus
                 If sTextWithoutSelection.IndexOf(Me.sNegativeSign) = -1 Then
@@ -49,7 +49,7 @@ Namespace Widgets
                 End If
 
                 'Si le point n'existe pas, alors on l'autorise
-            ElseIf e.KeyChar = Me.sDecimalSeparator.ToCharArray(0) AndAlso Me.GetTextWithoutSelection.IndexOf(Me.sDecimalSeparator) = -1 Then
+            ElseIf e.KeyChar = Me.sDecimalSeparator.ToCharArray()(0) AndAlso Me.GetTextWithoutSelection.IndexOf(Me.sDecimalSeparator) = -1 Then
                 Me.PlaceChar(e)
 
             ElseIf Char.IsDigit(e.KeyChar) Then

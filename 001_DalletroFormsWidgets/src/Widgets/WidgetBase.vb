@@ -207,6 +207,8 @@ Partial Public MustInherit Class WidgetBase
 		' override runs before the derived class's own field initializers and constructor body. An
 		' override must not depend on instance fields that the derived constructor sets.
 		oBounds.Size = DefaultSize
+		iWidth = oBounds.Width
+		iHeight = oBounds.Height
 		Me.oBackColor = Color.White
 	End Sub
 #End Region
@@ -745,6 +747,46 @@ Partial Public MustInherit Class WidgetBase
 		End Set
 	End Property
 
+	''' <summary>
+	''' Sets the bounds the widget asks for. A docked widget is placed again by its container.
+	''' </summary>
+	Public Sub SetBounds(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
+		SetBoundsCore(x, y, width, height, specified)
+		If oDock <> DockStyle.None AndAlso oContainer IsNot Nothing Then
+			oContainer.Layout()
+		End If
+	End Sub
+
+	''' <summary>
+	''' Places the widget. The specified parts are also kept as its own bounds (InternalX,
+	''' InternalY, InternalWidth, InternalHeight), which a layout passing None leaves as they are.
+	''' </summary>
+	Public Overridable Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
+		If (specified And BoundsSpecified.X) <> 0 Then iX = x
+		If (specified And BoundsSpecified.Y) <> 0 Then iY = y
+		If (specified And BoundsSpecified.Width) <> 0 Then iWidth = width
+		If (specified And BoundsSpecified.Height) <> 0 Then iHeight = height
+		Dim bResized As Boolean = oBounds.Width <> width OrElse oBounds.Height <> height
+		' The old area is repainted too, so nothing is left behind when the widget moves.
+		Invalidate()
+		oBounds = New Rectangle(x, y, width, height)
+		CalculateBounds()
+		If bResized Then
+			OnResize()
+		Else
+			Invalidate()
+		End If
+	End Sub
+
+	''' <summary>
+	''' Computes the bounds without margins and without padding, in the same coordinates as
+	''' oBounds.
+	''' </summary>
+	Protected Overridable Sub CalculateBounds()
+		oBoundsWithoutMargins = New Rectangle(oBounds.X + oMargin.Left, oBounds.Y + oMargin.Top, oBounds.Width - oMargin.Horizontal, oBounds.Height - oMargin.Vertical)
+		oBoundsWithoutPadding = New Rectangle(oBoundsWithoutMargins.X + oPadding.Left, oBoundsWithoutMargins.Y + oPadding.Top, oBoundsWithoutMargins.Width - oPadding.Horizontal, oBoundsWithoutMargins.Height - oPadding.Vertical)
+	End Sub
+
 	<Browsable(False)> _
 	Public ReadOnly Property InternalX As Integer
 		Get
@@ -1000,7 +1042,7 @@ Partial Public MustInherit Class WidgetBase
 				' checked before upper-casing, and the stored value is always upper case, so "ab"
 				' is kept as "AB".
 				If value.Length > 2 Then
-					Throw New ArgumentException(ResourceStrings.GetString(262907856))
+					Throw New ArgumentException(StringDecryptor.GetString(262907856))
 				End If
 				sQuickAccessKey = value.ToUpper()
 			End If
@@ -1035,7 +1077,7 @@ Partial Public MustInherit Class WidgetBase
 				Return oBounds
 			End If
 			Dim oParentBounds As Object = oContainer.BoundsInSurface
-			Return New Rectangle(CInt(CallByName(oParentBounds, ResourceStrings.GetString(262907449), CallType.Get) + oBounds.X), CInt(CallByName(oParentBounds, ResourceStrings.GetString(262907393), CallType.Get) + oBounds.Y), oBounds.Width, oBounds.Height)
+			Return New Rectangle(CInt(CallByName(oParentBounds, StringDecryptor.GetString(262907449), CallType.Get) + oBounds.X), CInt(CallByName(oParentBounds, StringDecryptor.GetString(262907393), CallType.Get) + oBounds.Y), oBounds.Width, oBounds.Height)
 		End Get
 	End Property
 
@@ -1253,6 +1295,15 @@ Partial Public MustInherit Class WidgetBase
 			End If
 		End If
 		RaiseEvent MouseMove(Me, e)
+	End Sub
+
+	''' <summary>
+	''' Called when a mouse button is pressed. e is in the container's coordinates.
+	''' </summary>
+	''' <param name="e">The event data.</param>
+	Protected Friend Overridable Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+		oMouseDownLocation = e.Location
+		RaiseEvent MouseDown(Me, e)
 	End Sub
 
 	''' <summary>

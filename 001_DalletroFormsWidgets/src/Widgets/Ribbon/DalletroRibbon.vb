@@ -10,7 +10,7 @@ Namespace Widgets.Ribbon
     ''' </summary>
     ''' <example>To create a ribbon on your aplication, add DalletroRibbon object to your form and set its MainContainer property to an instance of ribbon class.
     ''' Also, don't forget to set the form's layotsystem to a Dalletro.Forms.Widgets.Layout.DockLayoutSystem instance.</example>
-    <System.ComponentModel.LicenseProvider(GetType(SurfaceLicenseProvider))> _
+    <System.ComponentModel.LicenseProvider(GetType(ProductLicenseProvider))> _
     <Designer(GetType(Design.DalletroRibbonDesigner))> _
     Public Class DalletroRibbon
         Inherits HostSurfaceBase

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 
 Namespace Widgets.Ribbon
 
-    <System.ComponentModel.LicenseProvider(GetType(SurfaceLicenseProvider))> _
+    <System.ComponentModel.LicenseProvider(GetType(ProductLicenseProvider))> _
     <Designer(GetType(Design.DalletroStatusBarDesigner))> _
     Public Class DalletroStatusBar
         Inherits HostSurfaceBase

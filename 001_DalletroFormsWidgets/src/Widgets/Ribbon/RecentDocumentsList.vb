@@ -110,16 +110,16 @@ Public Class RecentDocumentsList
     Protected Overrides Sub OnPrevious(ByVal sender As Object, ByVal e As EventArgs)
         Dim mgr As Animation.AnimationManager = ToolkitManager.GetInstance.Renderer.AnimationManager
         ' Each click animates the offset 18 pixels back toward the top.
-        Dim animation As Animation.AnimationBase = New Animation.ScrollAnimation(Me, Me, Animation.AnimationEvent.ScrollDown, 3, Me.iYOffset, Me.iYOffset + 18)
-        mgr.AddAnimation(animation)
+        Dim oAnimation As Animation.AnimationBase = New Animation.ScrollAnimation(Me, Me, Animation.AnimationEvent.ScrollDown, 3, Me.iYOffset, Me.iYOffset + 18)
+        mgr.AddAnimation(oAnimation)
     End Sub
 
     Protected Overrides Sub OnNext(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim mgr As Animation.AnimationManager = ToolkitManager.GetInstance.Renderer.AnimationManager
         ' Each click animates the offset 18 pixels further down the list.
-        Dim animation As Animation.AnimationBase = New Animation.ScrollAnimation(Me, Me, Animation.AnimationEvent.ScrollUp, 3, Me.iYOffset, Me.iYOffset - 18)
-        mgr.AddAnimation(animation)
+        Dim oAnimation As Animation.AnimationBase = New Animation.ScrollAnimation(Me, Me, Animation.AnimationEvent.ScrollUp, 3, Me.iYOffset, Me.iYOffset - 18)
+        mgr.AddAnimation(oAnimation)
 
     End Sub
 

@@ -210,7 +210,7 @@ Public Class Ribbon
         End Set
     End Property
 
-    Protected Sub OnActivePageChanged(ByVal oOldPage As ChildComponent.ITabPage, ByVal oNewPage As ChildComponent.ITabPage)
+    Protected Sub OnActivePageChanged(ByVal oOldPage As ITabPage, ByVal oNewPage As ITabPage)
         Me.oRibbonTabBar.InvalidateButtonForPage(oOldPage)
     End Sub
     Private oPageSwitcher As RibbonPageSwitcher

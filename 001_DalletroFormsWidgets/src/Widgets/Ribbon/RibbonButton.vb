@@ -50,7 +50,7 @@ Public Class RibbonButton
 
     End Function
 
-    Friend Overrides Function GetKeyTipBounds() As Rectangle
+    Friend Overrides Function GetQuickAccessKeyBounds() As Rectangle
         ' With the image beside the text, the key tip starts at the image's horizontal centre and
         ' is centred vertically, 16 pixels high. Example: image at left 4, width 16, so the offset
         ' is 12.
@@ -60,7 +60,7 @@ Public Class RibbonButton
             Dim rec As Rectangle = Me.BoundsInSurface
             Return New Rectangle(rec.Left + (Me.oImageBounds.Left + Me.oImageBounds.Width \ 2), rec.Top + rec.Height \ 2 - 8, lWidth, 16)
         Else
-            Return MyBase.GetKeyTipBounds()
+            Return MyBase.GetQuickAccessKeyBounds()
         End If
     End Function
 
@@ -85,7 +85,7 @@ Public Class RibbonButton
         End If
     End Function
 
-    Protected Overrides Sub OnDrawForeground(ByVal e As Dalletro.Forms.Widgets.Rendering.PaintWidgetArgs)
+    Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
         Dim clr As Color
 
         ' An empty or transparent fore color falls back to the renderer's light color inside a

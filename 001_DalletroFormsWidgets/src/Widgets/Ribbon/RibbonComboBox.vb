@@ -11,7 +11,7 @@ Public Class RibbonComboBox
 
     Public Sub New()
         MyBase.New()
-        Me.oButton.SetButtonMode(ComboBoxButtonMode.Ribbon)
+        Me.oButton.SetMode(ComboBoxButtonMode.Ribbon)
     End Sub
 
     Protected Overrides Sub OnDrawBackground(ByVal e As PaintWidgetArgs)

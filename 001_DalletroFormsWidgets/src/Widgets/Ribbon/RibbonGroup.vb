@@ -60,6 +60,10 @@ Namespace Widgets.Ribbon
             Return bIsPopupCopy
         End Function
 
+        Friend Sub SetPopupCopyFlag(ByVal value As Boolean)
+            bIsPopupCopy = value
+        End Sub
+
         Public Property DisplayMode() As RibbonGroupDisplayMode
             Get
                 Return eDisplayMode
@@ -584,7 +588,7 @@ Namespace Widgets.Ribbon
             Return KeyTipPosition.C
         End Function
 
-        Friend Overrides Function GetKeyTipBounds() As Rectangle
+        Friend Overrides Function GetQuickAccessKeyBounds() As Rectangle
             Dim iTextWidth = TextRenderer.MeasureText(MyBase.QuickAccessKey, Font).Width + 2
             With BoundsInSurface
                 ' The tip is 16 px tall, centered vertically, and starts 8 px left of the right
@@ -682,10 +686,18 @@ Namespace Widgets.Ribbon
         Protected bUseAnimations As Boolean = False
         Public Event ActivePageChanged(ByVal oOldPage As ITabPage, ByVal oNewPage As ITabPage)
         Private bSwitching As Boolean = False
+        Private bIsForPopup As Boolean = False
 
         Friend Function IsSwitching() As Boolean
             Return bSwitching
         End Function
+
+        ''' <summary>
+        ''' Marks the switcher that shows a minimized ribbon's page in a popup.
+        ''' </summary>
+        Friend Sub SetIsForPopup(ByVal value As Boolean)
+            bIsForPopup = value
+        End Sub
 
         Public ReadOnly Property ActivePage() As RibbonGroupContainer
             Get

@@ -110,7 +110,7 @@ Namespace Widgets.Ribbon
             End If
         End Sub
 
-        Friend Overrides Function GetKeyTipPosition() As Rectangle
+        Friend Overrides Function GetQuickAccessKeyBounds() As Rectangle
             Dim iWidth As Integer = TextRenderer.MeasureText(QuickAccessKey, Font).Width + 2
             Dim oArea As Rectangle = BoundsInSurface
 

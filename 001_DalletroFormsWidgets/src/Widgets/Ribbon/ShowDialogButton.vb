@@ -4,7 +4,7 @@ Imports System.Drawing.Drawing2D
 
 Namespace Widgets.Ribbon
 
-    <Designer(GetType(ShowDialogButtonDesigner))> _
+    <Designer(GetType(NonDeletableWidgetDesigner))> _
     Public Class ShowDialogButton
         Inherits ToolBarButton
 

@@ -184,7 +184,7 @@ Public Class DalletroForm
 
         If Me.oRibbon Is Nothing Then
             If (Me.UseSkin) Then
-                Me.SetHotButton(Me.GetCaptionButtonHitTest(New Point(e.X, e.Y)))
+                Me.SetHotButton(Me.GetCaptionButtonHitTest(New Drawing.Point(e.X, e.Y)))
             End If
 
         End If
@@ -196,7 +196,7 @@ Public Class DalletroForm
     ''' Close is tested first, then Min, then Max, so the first match wins if bounds overlap.
     ''' Nothing is returned outside all three.
     ''' </summary>
-    Protected Function GetCaptionButtonHitTest(ByVal oPt As Point) As TitleBarButton
+    Protected Function GetCaptionButtonHitTest(ByVal oPt As Drawing.Point) As TitleBarButton
         If CloseButton.Bounds.Contains(oPt) Then
             Return CloseButton
         End If
@@ -454,7 +454,7 @@ Public Class DalletroForm
 #End Region
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        Dim oPt As Point
+        Dim oPt As Drawing.Point
         Dim oGr As Graphics
         Dim wpParam, lpParam As IntPtr
 
@@ -488,7 +488,7 @@ Public Class DalletroForm
                     lpParam = m.LParam
                     ' LParam packs screen coordinates. Point(Int32) splits them into the low and
                     ' high words.
-                    oPt = PointToClient(New Point(lpParam.ToInt32))
+                    oPt = PointToClient(New Drawing.Point(lpParam.ToInt32))
                     m.Result = New IntPtr(Theme.GetHitTest(oPt, Me, Me.ClientRectangle))
                     Return
                 End If

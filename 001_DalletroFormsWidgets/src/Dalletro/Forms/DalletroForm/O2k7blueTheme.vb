@@ -240,26 +240,26 @@ Namespace Global.Dalletro.Forms.DalletroForm
                 ' 18x18 grip.
                 If oPt.X < oRect.Left + 4 Then
                     If oPt.Y < oRect.Top + 4 Then
-                        Return NativeMethods.HTTOPLEFT
+                        Return Win32.HTTOPLEFT
                     ElseIf oPt.Y > oRect.Bottom - 4 Then
-                        Return NativeMethods.HTBOTTOMLEFT
+                        Return Win32.HTBOTTOMLEFT
                     Else
-                        Return NativeMethods.HTLEFT
+                        Return Win32.HTLEFT
                     End If
                 ElseIf oPt.X > oRect.Right - 18 Then
                     If oPt.Y > oRect.Bottom - 18 Then
-                        Return NativeMethods.HTBOTTOMRIGHT
+                        Return Win32.HTBOTTOMRIGHT
                     ElseIf oPt.X > oRect.Right - 4 Then
                         If oPt.Y < oRect.Top + 4 Then
-                            Return NativeMethods.HTTOPRIGHT
+                            Return Win32.HTTOPRIGHT
                         Else
                             Return 11 'HTRIGHT
                         End If
                     End If
                 ElseIf oPt.Y > oRect.Bottom - 4 Then
-                    Return NativeMethods.HTBOTTOM
+                    Return Win32.HTBOTTOM
                 ElseIf oPt.Y < oRect.Top + 4 And oPt.X < oRect.Right - 100 Then
-                    Return NativeMethods.HTTOP
+                    Return Win32.HTTOP
                 End If
             End If
             If oForm.TitleBarBounds.Contains(oPt) Then
@@ -275,7 +275,7 @@ Namespace Global.Dalletro.Forms.DalletroForm
                 If oForm.MinButton.Bounds.Contains(oPt) OrElse oForm.MaxButton.Bounds.Contains(oPt) OrElse oForm.CloseButton.Bounds.Contains(oPt) Then
                     Return 1 'HTCLIENT
                 End If
-                Return NativeMethods.HTCAPTION
+                Return Win32.HTCAPTION
             End If
             Return 1 'HTCLIENT
         End Function

@@ -1,0 +1,5 @@
+''' <summary>
+''' Marker type: ToolboxBitmap attributes and resource lookups name it to reach this assembly.
+''' </summary>
+Friend NotInheritable Class ToolboxImages
+End Class
