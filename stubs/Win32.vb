@@ -1,5 +1,7 @@
 ' Stand-in for the few Windows API calls the library makes (user32.dll, dwmapi.dll), which this
-' machine (Linux, Mono) does not have: each function does the real work through Windows Forms.
+' machine (Linux, Mono) does not have: each function does the real work through Windows Forms,
+' and SetParent also through Mono's own X11 window functions.
+Imports System.Reflection
 Imports System.Runtime.InteropServices
 
 Namespace Global.Dalletro.Forms.Common
@@ -50,6 +52,11 @@ Namespace Global.Dalletro.Forms.Common
 
         ' What DwmExtendFrameIntoClientArea returns when desktop composition is off.
         Private Const DWM_E_COMPOSITIONDISABLED As Integer = &H80263001
+
+        ' X11: the XChangeWindowAttributes mask bit for override_redirect.
+        Private Const CWOverrideRedirect As Integer = &H200
+
+        Private Declare Function XChangeWindowAttributes Lib "libX11" (ByVal pDisplay As IntPtr, ByVal pWindow As IntPtr, ByVal pValueMask As IntPtr, ByVal pAttributes As IntPtr) As Integer
 
         <StructLayout(LayoutKind.Sequential)> _
         Public Structure RECT
@@ -190,9 +197,10 @@ Namespace Global.Dalletro.Forms.Common
         End Function
 
         ''' <summary>
-        ''' Moves the window under a new parent window, or makes it a top-level window when
-        ''' hWndNewParent is IntPtr.Zero. Returns the old parent's handle (Zero when it had none or
-        ''' on failure). A form's handle is recreated when it changes between top-level and child.
+        ''' Moves the window under a new parent window, or onto the screen as a top-level window
+        ''' when hWndNewParent is IntPtr.Zero. Returns the old parent's handle (Zero when it had
+        ''' none or on failure). A form's handle is recreated when it changes between top-level
+        ''' and child.
         ''' </summary>
         Public Shared Function SetParent(ByVal hWndChild As IntPtr, ByVal hWndNewParent As IntPtr) As IntPtr
             Dim oChild As Control = Control.FromHandle(hWndChild)
@@ -218,6 +226,9 @@ Namespace Global.Dalletro.Forms.Common
                 If TypeOf oChild Is Form AndAlso oNewParent Is Nothing Then
                     DirectCast(oChild, Form).TopLevel = True
                 End If
+            End If
+            If oNewParent Is Nothing AndAlso Not TypeOf oChild Is Form Then
+                MoveToX11Root(oChild)
             End If
 
             If oOldParent Is Nothing Then
@@ -337,6 +348,58 @@ Namespace Global.Dalletro.Forms.Common
         Public Shared Function DwmExtendFrameIntoClientArea(ByVal hWnd As IntPtr, ByRef pMarInset As DwmMargins) As Integer
             Return DWM_E_COMPOSITIONDISABLED
         End Function
+
+        ''' <summary>
+        ''' Mono's X11 driver keeps a control's window that has no parent window (a WS_CHILD
+        ''' window, as every Control's is) under a hidden foster-parent window, as Windows parks it,
+        ''' and its own SetParent knows only parents that are controls. The X window is moved to the
+        ''' root window here, override-redirect so that the window manager neither frames nor
+        ''' focuses it, as Windows neither frames nor activates a child window put on the desktop.
+        ''' Nothing is done outside Mono's X11 driver or when the window is there already.
+        ''' </summary>
+        Private Shared Sub MoveToX11Root(ByVal oControl As Control)
+            Const STATIC_FIELD As BindingFlags = BindingFlags.Static Or BindingFlags.NonPublic
+            Dim oAssembly As [Assembly] = GetType(Control).Assembly
+            Dim tXplatUI As Type = oAssembly.GetType("System.Windows.Forms.XplatUI")
+            Dim tX11 As Type = oAssembly.GetType("System.Windows.Forms.XplatUIX11")
+            Dim tHwnd As Type = oAssembly.GetType("System.Windows.Forms.Hwnd")
+
+            If tXplatUI Is Nothing OrElse tX11 Is Nothing OrElse tHwnd Is Nothing Then
+                Return
+            End If
+            If Not tX11.IsInstanceOfType(tXplatUI.GetField("driver", STATIC_FIELD).GetValue(Nothing)) Then
+                Return
+            End If
+
+            Dim pDisplay As IntPtr = CType(tX11.GetField("DisplayHandle", STATIC_FIELD).GetValue(Nothing), IntPtr)
+            Dim pRoot As IntPtr = CType(tX11.GetField("RootWindow", STATIC_FIELD).GetValue(Nothing), IntPtr)
+            Dim oHwnd As Object = tHwnd.GetMethod("ObjectFromHandle").Invoke(Nothing, New Object() {oControl.Handle})
+            Dim pWindow As IntPtr = CType(tHwnd.GetField("whole_window", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oHwnd), IntPtr)
+            Dim aTree As Object() = New Object() {pDisplay, pWindow, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, 0}
+
+            SyncLock tX11.GetField("XlibLock", STATIC_FIELD).GetValue(Nothing)
+                ' XQueryTree(display, window, out root, out parent, out children, out count)
+                tX11.GetMethod("XQueryTree", STATIC_FIELD).Invoke(Nothing, aTree)
+                If CType(aTree(4), IntPtr) <> IntPtr.Zero Then
+                    tX11.GetMethod("XFree", STATIC_FIELD).Invoke(Nothing, New Object() {aTree(4)})
+                End If
+                If CType(aTree(3), IntPtr) = pRoot Then
+                    Return
+                End If
+
+                Dim tAttributes As Type = oAssembly.GetType("System.Windows.Forms.XSetWindowAttributes")
+                Dim pAttributes As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(tAttributes))
+                Try
+                    Marshal.StructureToPtr(Activator.CreateInstance(tAttributes), pAttributes, False)
+                    Marshal.WriteInt32(pAttributes, Marshal.OffsetOf(tAttributes, "override_redirect").ToInt32, 1)
+                    XChangeWindowAttributes(pDisplay, pWindow, New IntPtr(CWOverrideRedirect), pAttributes)
+                Finally
+                    Marshal.FreeHGlobal(pAttributes)
+                End Try
+                tX11.GetMethod("XReparentWindow", STATIC_FIELD).Invoke(Nothing, New Object() {pDisplay, pWindow, pRoot, oControl.Left, oControl.Top})
+                tX11.GetMethod("XFlush", STATIC_FIELD).Invoke(Nothing, New Object() {pDisplay})
+            End SyncLock
+        End Sub
 
         ''' <summary>Screen position of the window's client origin; (0, 0) for IntPtr.Zero.</summary>
         Private Shared Function TryGetClientOrigin(ByVal hWnd As IntPtr, ByRef oOrigin As System.Drawing.Point) As Boolean

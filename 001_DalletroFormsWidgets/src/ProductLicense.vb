@@ -150,12 +150,13 @@ Friend Class ProductLicense
     End Sub
 
     ''' <summary>
-    ''' The key from GetRegistrationKey replaces the provider's key. The payload is then checked
+    ''' The key from GetRegistrationKey replaces the provider's key; an empty key verifies nothing. The payload is then checked
     ''' with SHA1 against the Base64 signature, and malformed Base64 throws a FormatException that
     ''' is not caught here.
     ''' </summary>
     Public Function VerifySignature() As Boolean
-        If Me.saved Then
+        ' With no public key there is nothing to verify against, so nothing verifies.
+        If Me.saved AndAlso Not String.IsNullOrEmpty(Me.GetRegistrationKey()) Then
             Me.rsaProvider.FromXmlString(Me.GetRegistrationKey())
             Dim sha As New System.Security.Cryptography.SHA1CryptoServiceProvider()
             Me.rsaProvider.FromXmlString(Me.GetRegistrationKey())

@@ -1,0 +1,51 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' What the tests share: a surface on a shown form, and a user who answers the licence prompts No.
+''' </summary>
+Friend Module TestHost
+    Private oAnswerer As System.Threading.Timer
+
+    ''' <summary>
+    ''' Closes every message box that opens, as a user clicking No (or OK) would.
+    ''' </summary>
+    Friend Sub AnswerPromptsNo()
+        If oAnswerer IsNot Nothing Then Return
+        oAnswerer = New System.Threading.Timer(Sub()
+                                  For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                      If oForm.GetType().FullName.Contains("MessageBox") Then
+                                          oForm.BeginInvoke(New MethodInvoker(Sub() oForm.DialogResult = DialogResult.No))
+                                      End If
+                                  Next
+                              End Sub, Nothing, 200, 200)
+    End Sub
+
+    ''' <summary>
+    ''' A HostSurface on a shown form, its main container docked to fill, as the demo joins them.
+    ''' </summary>
+    Friend Function NewSurface(ByVal oMain As ContainerBase, Optional ByVal oSize As Size = Nothing) As HostSurface
+        AnswerPromptsNo()
+        Dim oForm As New Form()
+        oForm.ClientSize = If(oSize.IsEmpty, New Size(300, 200), oSize)
+        Dim oSurface As New HostSurface()
+        oSurface.Dock = DockStyle.Fill
+        oSurface.MainContainer = oMain
+        oForm.Controls.Add(oSurface)
+        oForm.Show()
+        Application.DoEvents()
+        Return oSurface
+    End Function
+
+    ''' <summary>
+    ''' Runs a widget's own layout, as its first paint would before drawing.
+    ''' </summary>
+    Friend Sub LayOut(ByVal oWidget As WidgetBase)
+        Using oBitmap As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(oBitmap)
+            GetType(WidgetBase).GetMethod("InternalLayout", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oWidget, New Object() {g})
+        End Using
+    End Sub
+
+    Friend Function MouseAt(ByVal x As Integer, ByVal y As Integer, Optional ByVal eButton As MouseButtons = MouseButtons.Left) As MouseEventArgs
+        Return New MouseEventArgs(eButton, 1, x, y, 0)
+    End Function
+End Module
