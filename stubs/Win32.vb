@@ -238,9 +238,9 @@ Namespace Global.Dalletro.Forms.Common
         End Function
 
         ''' <summary>
-        ''' SW_HIDE (0) hides the window, any other command shows it. Whether a shown top-level
-        ''' window takes the focus is left to the window's styles (WS_EX_NOACTIVATE) and, under
-        ''' Mono, to the window manager. Returns whether the window was visible before.
+        ''' SW_HIDE (0) hides the window, any other command shows it (Control.Visible) without
+        ''' activating it: under Mono a window that SetParent put on the screen is override-redirect,
+        ''' which no window manager focuses. Returns whether the window was visible before.
         ''' </summary>
         Public Shared Function ShowWindow(ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
             Dim oControl As Control = Control.FromHandle(hWnd)
