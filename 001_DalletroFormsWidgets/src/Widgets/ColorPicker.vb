@@ -15,6 +15,34 @@ Namespace Widgets
         Private oItemSize As Size
         Private oHotItem As ColorPickerItem
 
+        ''' <summary>
+        ''' Starts with the ten standard colours in 12 px swatches and the default padding, which
+        ''' gives the 153 x 18 the picker is drawn at.
+        ''' </summary>
+        Public Sub New()
+            Me.oColorItems = New List(Of ColorPickerItem)
+            Me.oItemSize = New Size(12, 12)
+            Me.oPadding = Me.DefaultPadding
+            Me.oColors = New ColorCollection(Me)
+            For Each oColor As Color In New Color() {Color.FromArgb(192, 0, 0), Color.Red, Color.FromArgb(255, 192, 0), Color.Yellow, Color.FromArgb(146, 208, 80), _
+                                                     Color.FromArgb(0, 176, 80), Color.FromArgb(0, 176, 240), Color.FromArgb(0, 112, 192), Color.FromArgb(0, 32, 96), Color.FromArgb(112, 48, 160)}
+                Me.oColors.Add(oColor)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' One swatch per colour, left to right inside the padding, 3 px apart, in the container's
+        ''' coordinates like the mouse events.
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            Me.CalculateBounds()
+            Me.oColorItems.Clear()
+            Me.oHotItem = Nothing
+            For i As Integer = 0 To Me.oColors.Count - 1
+                Me.oColorItems.Add(New ColorPickerItem(New Rectangle(Me.oBoundsWithoutPadding.Left + i * (Me.oItemSize.Width + 3), Me.oBoundsWithoutPadding.Top, Me.oItemSize.Width, Me.oItemSize.Height), Me.oColors(i)))
+            Next
+        End Sub
+
         Public Overrides ReadOnly Property DefaultPadding() As Padding
             Get
                 Return New Padding(3)

@@ -21,6 +21,24 @@ Namespace Widgets
         Protected oStyle As ComboBoxStyle
         Protected oSelectedIndex As Integer
 
+        ''' <summary>
+        ''' The arrow button is the only child. The list box lives in the popup and holds the
+        ''' items; its ItemSelected and DrawListItem come back here. Nothing is selected at first,
+        ''' and the style is the DropDown its DefaultValue names.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+            oListBox = New ComboListBox()
+            oItems = oListBox.Items
+            oButton = New ComboBoxButton()
+            Add(oButton)
+            oSelectedIndex = -1
+            oStyle = ComboBoxStyle.DropDown
+            AddHandler oButton.Click, AddressOf OnArrowClicked
+            AddHandler oListBox.ItemSelected, AddressOf OnItemSelected
+            AddHandler oListBox.DrawListItem, AddressOf OnDrawListItem
+        End Sub
+
         <RefreshProperties(RefreshProperties.All), TypeConverter("System.Windows.Forms.Design.DataSourceConverter, System.Design")> _
         Public Property DataSource() As Object
             Get

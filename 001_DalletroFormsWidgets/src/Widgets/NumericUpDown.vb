@@ -60,7 +60,7 @@ Public Class NumericUpDown
 		End Get
 		Set (value As Decimal)
 			If fValue <> value Then
-				If fValue < fMinimum OrElse fValue > fMaximum Then
+				If value < fMinimum OrElse value > fMaximum Then
 					Throw New Exception("Value must be between " & _
 							fMinimum & " and " & fMaximum)
 				End If

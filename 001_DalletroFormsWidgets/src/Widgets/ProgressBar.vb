@@ -17,6 +17,15 @@ Namespace Widgets
         Private bShowPercentage As Boolean
         Private sUnit As String
 
+        ''' <summary>
+        ''' Starts at the values the DefaultValue attributes name, which the designer leaves out.
+        ''' </summary>
+        Public Sub New()
+            iMax = 100
+            iValue = 60
+            sUnit = "%"
+            bShowPercentage = True
+        End Sub
 
         <DefaultValue(GetType(String), "%")> _
         Public Property Unit() As String

@@ -133,6 +133,18 @@ Namespace Widgets
 		End Sub
 
 		''' <summary>
+		''' Fired when a mouse button is pressed over the widget. A left press starts the drag from
+		''' that point, in the scroll bar's coordinates.
+		''' </summary>
+		Protected Friend Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+			MyBase.OnMouseDown(e)
+			If e.Button = MouseButtons.Left Then
+				Me.bMouseDown = True
+				Me.oMouseLastPos = e.Location
+			End If
+		End Sub
+
+		''' <summary>
 		''' Fired when the mouse hovers the widget.
 		''' </summary>
 		''' <param name="e">Holds the coordinates of the mouse cursor, relative to the upper-left corner of the control.</param>

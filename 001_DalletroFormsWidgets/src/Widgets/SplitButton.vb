@@ -22,14 +22,13 @@ Namespace Widgets
 		Protected oPopup As Popup
 
 		''' <summary>
-		''' Holds the bounds of the split button, relative to the upper-left corner of the 
-		''' widget.
+		''' Holds the bounds of the split button, in the container's coordinates like oBounds.
 		''' </summary>
 		Protected oSplitBounds As Rectangle
 
 		''' <summary>
-		''' Holds the bounds of the button part of the widget, relative to the upper-left 
-		''' corner of the widget.
+		''' Holds the bounds of the button part of the widget, in the container's coordinates
+		''' like oBounds.
 		''' </summary>
 		Protected oNonSplitBounds As Rectangle
 
@@ -80,8 +79,7 @@ Namespace Widgets
 		End Property
 
 		''' <summary>
-		''' Indicates the bounds of the split button, relative to the upper-left corner of the 
-		''' widget.
+		''' Indicates the bounds of the split button, in the container's coordinates.
 		''' </summary>
 		<DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
 		Public ReadOnly Property SplitBounds() As Rectangle
@@ -91,8 +89,7 @@ Namespace Widgets
 		End Property
 
 		''' <summary>
-		''' Indicates the bounds of the button part of the widget, relative to the upper-left 
-		''' corner of the widget.
+		''' Indicates the bounds of the button part of the widget, in the container's coordinates.
 		''' </summary>
 		<DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
 		Public ReadOnly Property NonSplitBounds() As Rectangle
@@ -209,6 +206,21 @@ Namespace Widgets
 		Public Overrides Sub QuickActivate()
 			' The accelerator key acts as a plain click and does not open the popup.
 			Me.PerformClick()
+		End Sub
+
+		''' <summary>
+		''' Splits the bounds without margins: with a drop-down style the split part is the 11
+		''' pixel strip on the right where the arrow is drawn, the rest is the button part.
+		''' Without one the whole is the button part and the split part is empty.
+		''' </summary>
+		Protected Overrides Sub CalculateBounds()
+			MyBase.CalculateBounds()
+			Me.oNonSplitBounds = Me.oBoundsWithoutMargins
+			Me.oSplitBounds = Rectangle.Empty
+			If Me.eSplitButtonStyle <> SplitButtonStyle.None Then
+				Me.oSplitBounds = New Rectangle(Me.oBoundsWithoutMargins.Right - 11, Me.oBoundsWithoutMargins.Top, 11, Me.oBoundsWithoutMargins.Height)
+				Me.oNonSplitBounds.Width -= 11
+			End If
 		End Sub
 
 		''' <summary>

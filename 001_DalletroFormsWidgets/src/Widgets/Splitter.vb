@@ -129,7 +129,7 @@ Namespace Widgets
 		''' Draws a splitter line path like to windows behavior.
 		''' </summary>
 		''' <param name="bVertical">Vertical or horizontal.</param>
-		''' <param name="oPt">Point to which end the line. This point is in the client coordinate of the splitter.</param>
+		''' <param name="oPt">Point to which end the line. This point is in the surface's coordinates.</param>
 		Protected Sub DrawReversibleSplitter(ByVal bVertical As Boolean, ByVal oPt As Point)
 			'draw a ghost line from first to second in screen coord
 			Dim oSplitterBounds As Rectangle = Me.BoundsInSurface
@@ -163,6 +163,46 @@ Namespace Widgets
 			' Left and Right docking resize widths; Top and Bottom resize heights.
 			Return (Me.oDock = DockStyle.Left OrElse Me.oDock = DockStyle.Right)
 		End Function
+
+		''' <summary>
+		''' Fired when a mouse button is pressed over the widget. The press point starts the drag.
+		''' </summary>
+		Protected Friend Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+			MyBase.OnMouseDown(e)
+			Me.oMouseDownPoint = e.Location
+			Me.oLastMousePosition = e.Location
+		End Sub
+
+		''' <summary>
+		''' Fired when the mouse moves. While the left button drags the splitter, live resize
+		''' changes the target by each step at once; otherwise the ghost line follows the mouse on
+		''' the surface, and the release applies the whole drag.
+		''' </summary>
+		Protected Friend Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
+			MyBase.OnMouseMove(e)
+			If e.Button <> MouseButtons.Left OrElse Me.oMouseDownPoint = Point.Empty Then
+				Return
+			End If
+			If Me.bLiveResize Then
+				Dim oTargetWidget As WidgetBase = Me.GetTargetWidget()
+				If oTargetWidget IsNot Nothing Then
+					If IsVerticalSplitter() Then
+						oTargetWidget.Width += (e.X - Me.oLastMousePosition.X)
+					Else
+						oTargetWidget.Height += (e.Y - Me.oLastMousePosition.Y)
+					End If
+				End If
+			ElseIf Me.oSurface IsNot Nothing Then
+				' The old line is inverted back before the new one is drawn. The points are moved
+				' from the container's coordinates to the surface's.
+				Dim oOffset As Point = New Point(Me.BoundsInSurface.X - Me.oBounds.X, Me.BoundsInSurface.Y - Me.oBounds.Y)
+				If Me.oLastMousePosition <> Me.oMouseDownPoint Then
+					Me.DrawReversibleSplitter(IsVerticalSplitter(), New Point(Me.oLastMousePosition.X + oOffset.X, Me.oLastMousePosition.Y + oOffset.Y))
+				End If
+				Me.DrawReversibleSplitter(IsVerticalSplitter(), New Point(e.X + oOffset.X, e.Y + oOffset.Y))
+			End If
+			Me.oLastMousePosition = e.Location
+		End Sub
 
 		''' <summary>
 		''' Fired when a mouse button is released over the widget.

@@ -35,6 +35,18 @@ Namespace Widgets
         Protected iSelectionDirection As SelectionDirection
         Protected iLastCaretTranslatedPosition As Integer
 
+        ''' <summary>
+        ''' Creates the empty buffer, the empty selection and the caret at 0. The margin is the
+        ''' default one, since the Margin setter takes no value.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+            oBuffer = New TextBuffer()
+            oSelection = New TextFieldSelection()
+            oCaret = New Caret(Me)
+            oMargin = DefaultMargin
+        End Sub
+
         Public Overrides ReadOnly Property DefaultSize() As System.Drawing.Size
             Get
                 Return New Size(120, 22)

@@ -134,6 +134,26 @@ Namespace Widgets
         End Property
 
         ''' <summary>
+        ''' The 16 px step buttons sit at both ends, in the bar's own coordinates. Between them lies
+        ''' the line, and on it the 9 px navigator centred at the value, both in the container's
+        ''' coordinates like oBounds. Example: bounds 0,0,140,18 and value 50 of 0..100 give the
+        ''' line 16..124 and the navigator at x 66.
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            Me.CalculateBounds()
+            Dim iLeft As Integer = Me.oBoundsWithoutPadding.Left - Me.oBounds.Left
+            Dim iTop As Integer = Me.oBoundsWithoutPadding.Top - Me.oBounds.Top
+            Me.oButtonMin.SetBoundsCore(iLeft, iTop, 16, 16, System.Windows.Forms.BoundsSpecified.All)
+            Me.oButtonMax.SetBoundsCore(iLeft + Me.oBoundsWithoutPadding.Width - 16, iTop, 16, 16, System.Windows.Forms.BoundsSpecified.All)
+            Me.oRectLine = New Rectangle(Me.oBoundsWithoutPadding.Left + 16, Me.oBoundsWithoutPadding.Top, Me.oBoundsWithoutPadding.Width - 32, Me.oBoundsWithoutPadding.Height)
+            Dim iX As Integer = Me.oRectLine.Left
+            If Me.iMax > Me.iMin Then
+                iX += CInt((Me.iValue - Me.iMin) * Me.oRectLine.Width / (Me.iMax - Me.iMin))
+            End If
+            Me.oRectNavigator = New Rectangle(iX - 4, Me.oBoundsWithoutPadding.Top + 1, 9, Me.oBoundsWithoutPadding.Height - 2)
+        End Sub
+
+        ''' <summary>
         ''' Maps a pixel x to a value: offset into the line, divided by the line width, times the
         ''' range, plus the minimum, then clamped. Example: line X=20, width 100, range 0 to 100,
         ''' and a click at x=70 gives (50/100)*100+0 = 50. A drag past either end clamps to the

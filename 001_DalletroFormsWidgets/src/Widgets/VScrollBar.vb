@@ -14,6 +14,22 @@ Namespace Widgets
         End Property
 
         ''' <summary>
+        ''' Square arrows at the top and the bottom and the thumb between them at the value, in the
+        ''' bar's own coordinates. The shaft rectangles above and below the thumb are in the
+        ''' container's coordinates, like the mouse events. Example: 17 x 130 with range 0..40,
+        ''' LargeChange 10 and value 0 give the thumb 17..41 and the last shaft 41..113.
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            Me.CalculateBounds()
+            Dim iSize As Integer = Me.oBounds.Width
+            Me.oFirstArrow.SetBoundsCore(0, 0, iSize, iSize, BoundsSpecified.All)
+            Me.oLastArrow.SetBoundsCore(0, Me.oBounds.Height - iSize, iSize, iSize, BoundsSpecified.All)
+            Me.oThumb.SetBoundsCore(0, Me.GetThumbTop(), iSize, Me.GetThumbHeight(), BoundsSpecified.All)
+            Me.oFirstShaftRect = New Rectangle(Me.oBounds.Left, Me.oBounds.Top + iSize, iSize, Me.oThumb.Top - iSize)
+            Me.oLastShaftRect = New Rectangle(Me.oBounds.Left, Me.oBounds.Top + Me.oThumb.Bounds.Bottom, iSize, Me.oLastArrow.Top - Me.oThumb.Bounds.Bottom)
+        End Sub
+
+        ''' <summary>
         ''' Called when the bar was moved
         ''' </summary>
         ''' <remarks></remarks>
