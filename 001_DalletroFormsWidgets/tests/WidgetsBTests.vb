@@ -500,4 +500,91 @@ Public Class WidgetsBTests
         oHost.SetBounds(10, 10, 80, 20, BoundsSpecified.All)
         Assert.ThrowsAny(Of Exception)(Sub() LayOut(oHost))
     End Sub
+
+    <Fact>
+    Public Sub Rules_ValueLimits()
+        ' TrackBar: a step past Minimum stays there and raises nothing.
+        Dim oPanel As Panel = NewPanel()
+        Dim oTrack As New TrackBar() With {.Value = 5}
+        oPanel.Children.Add(oTrack)
+        oTrack.SetBounds(0, 0, 140, 18, BoundsSpecified.All)
+        LayOut(oTrack)
+        Dim iTrackChanges As Integer
+        AddHandler oTrack.ValueChanged, Sub(s) iTrackChanges += 1
+        Click(oPanel, 5, 8)
+        Click(oPanel, 5, 8)
+        Assert.Equal({0, 1}, {oTrack.Value, iTrackChanges})
+        ' Scroll bar: values end at Maximum - LargeChange, however far it scrolls.
+        Dim oScroll As New VScrollBar()
+        oScroll.Scroll(1000)
+        Assert.Equal(30, oScroll.Value)
+        oScroll.Scroll(-1000)
+        Assert.Equal(0, oScroll.Value)
+        ' NumericUpDown: an out-of-range Value is refused; a lower Maximum pulls the value down.
+        Dim oUpDown As New NumericUpDown() With {.Value = 50}
+        Assert.ThrowsAny(Of Exception)(Sub() oUpDown.Value = 101)
+        oUpDown.Maximum = 20
+        Assert.Equal(20D, oUpDown.Value)
+    End Sub
+
+    <Fact>
+    Public Sub Rules_TextFieldSelectionStaysInText()
+        Dim oField As New TextField()
+        Type(oField, "abc")
+        ' Shift+Right at the end and Delete there change nothing.
+        oField.OnKeyDown(Key(Keys.Right Or Keys.Shift))
+        oField.OnKeyDown(Key(Keys.Delete))
+        Assert.Equal("abc", oField.Text)
+        ' Shift+Home selects back to the start; typing replaces it.
+        oField.OnKeyDown(Key(Keys.Left))
+        oField.OnKeyDown(Key(Keys.Home Or Keys.Shift))
+        Type(oField, "x")
+        Assert.Equal("xc", oField.Text)
+        ' Back at the start and Shift+Left there change nothing; Shift+End then Back clears.
+        oField.OnKeyDown(Key(Keys.Home))
+        oField.OnKeyDown(Key(Keys.Back))
+        oField.OnKeyDown(Key(Keys.Left Or Keys.Shift))
+        Type(oField, "y")
+        Assert.Equal("yxc", oField.Text)
+        oField.OnKeyDown(Key(Keys.End Or Keys.Shift))
+        oField.OnKeyDown(Key(Keys.Back))
+        Assert.Equal("y", oField.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Rules_PressesOutsideItemsDoNothing()
+        Dim oPanel As Panel = NewPanel(400, 300)
+        ' ListBox: below the last item.
+        Dim oList As New ListBox()
+        oList.Items.AddRange(New Object() {"a", "b"})
+        ' MonthCalendar: in the header, outside the day cells.
+        Dim oCalendar As New MonthCalendar()
+        ' ColorPicker: in the gap between two swatches.
+        Dim oPicker As New ColorPicker()
+        ' Splitter: the first child has no previous sibling to resize.
+        Dim oSplitter As New Splitter() With {.LiveResize = True}
+        oPanel.Children.AddRange(New WidgetBase() {oSplitter, oList, oCalendar, oPicker})
+        oList.SetBounds(10, 10, 100, 100, BoundsSpecified.All)
+        oCalendar.SetBounds(120, 10, 170, 176, BoundsSpecified.All)
+        oPicker.SetBounds(10, 200, 153, 18, BoundsSpecified.All)
+        LayOut(oPanel)
+        LayOut(oList)
+        LayOut(oCalendar)
+        LayOut(oPicker)
+        Dim iEvents As Integer
+        AddHandler oList.SelectedValueChanged, Sub(s, e) iEvents += 1
+        AddHandler oCalendar.DateDoubleClicked, Sub(s, d) iEvents += 1
+        AddHandler oPicker.ColorPicked, Sub(s, c) iEvents += 1
+        Click(oPanel, 20, 10 + 3 * 18)
+        oPanel.OnMouseDoubleClick(MouseAt(200, 10 + 28))
+        oPanel.OnMouseMove(MouseAt(10 + 3 + 13, 205, MouseButtons.None))
+        Click(oPanel, 10 + 3 + 13, 205)
+        Assert.Equal(-1, oList.SelectedIndex)
+        Assert.Equal(0, iEvents)
+        Dim oBefore As Rectangle = oList.Bounds
+        oPanel.OnMouseDown(MouseAt(2, 50))
+        oPanel.OnMouseMove(MouseAt(40, 50))
+        oPanel.OnMouseUp(MouseAt(40, 50))
+        Assert.Equal(oBefore, oList.Bounds)
+    End Sub
 End Class
