@@ -123,6 +123,14 @@ Public Class MenuItem
 		Return New Size With {.Width = oRealSize.Width + 27, .Height = 22}
 	End Function
 
+	''' <summary>
+	''' The check box frames the 16-pixel icon drawn at (3, 3), 2 pixels around it.
+	''' </summary>
+	Protected Overrides Sub CalculateBounds()
+		MyBase.CalculateBounds()
+		oCheckBounds = New Rectangle(oBounds.Left + 1, oBounds.Top + 1, 20, 20)
+	End Sub
+
 	''' <summary> has popup to show ! </summary>
 	Friend Function HasPopup() As Boolean
 		Return Me.oPopup IsNot Nothing

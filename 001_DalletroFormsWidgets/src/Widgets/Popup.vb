@@ -147,8 +147,8 @@ Public Class Popup
 
                 If Not oCurrentItem Is Nothing Then
 
-                    ' Enter activates the current item by sending it a left button release.
-                    oCurrentItem.OnMouseUp(New MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, oBounds.Left, oBounds.Top, 0))
+                    ' Enter activates the current item by sending it a left button release on it.
+                    oCurrentItem.OnMouseUp(New MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, oCurrentItem.Bounds.Left, oCurrentItem.Bounds.Top, 0))
 
                 End If
 
@@ -424,21 +424,15 @@ Public Class Popup
     End Sub
 
     ''' <summary>
-    ''' Does nothing unless shown. Unlike host-initiated closing, IsShown is still True inside
-    ''' Closed handlers here.
+    ''' Does nothing unless shown. The host's Closing raises Closing and Closed once, as when the
+    ''' host closes itself.
     ''' </summary>
     Public Sub HidePopup()
 
         If Not bShown Then Exit Sub
 
-        RaiseEvent Closing(Me, EventArgs.Empty)
-
         ' Hide the popup host
         oPopupHost.HidePopup()
-
-        RaiseEvent Closed(Me, EventArgs.Empty)
-
-        bShown = False
 
     End Sub
 

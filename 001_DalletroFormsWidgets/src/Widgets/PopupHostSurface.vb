@@ -240,6 +240,34 @@ Namespace Widgets
             End If
         End Sub
 
+        ''' <summary>A press on the grip starts resizing; the root container does not see it.</summary>
+        Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+            If oResizeType <> PopupResizeType.None AndAlso oResizeRect.Contains(e.Location) Then
+                bResizing = True
+                oLastMousePos = e.Location
+            Else
+                MyBase.OnMouseDown(e)
+            End If
+        End Sub
+
+        ''' <summary>While resizing, the popup follows the pointer; Vertical keeps the width.</summary>
+        Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
+            If bResizing Then
+                Dim iDeltaX As Integer = If(oResizeType = PopupResizeType.Both, e.X - oLastMousePos.X, 0)
+                ResizePopup(New Size(Width + iDeltaX, Height + e.Y - oLastMousePos.Y))
+                oLastMousePos = e.Location
+            Else
+                MyBase.OnMouseMove(e)
+            End If
+        End Sub
+
+        ''' <summary>The grip is the strip left under the container's rectangle.</summary>
+        Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+            MyBase.OnResize(e)
+            Dim oContainerRect As Rectangle = GetParentContainerRectangle()
+            oResizeRect = New Rectangle(ClientRectangle.Left, oContainerRect.Bottom, ClientRectangle.Width, ClientRectangle.Bottom - oContainerRect.Bottom)
+        End Sub
+
         Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
             If bResizing Then
                 bResizing = False
@@ -279,11 +307,12 @@ Namespace Widgets
 
         ''' <summary>Hides the popup.</summary>
         Public Sub HidePopup()
-            ' IsShown is already False when Closing handlers run. This does not remove the surface
-            ' from PopupManager; callers such as HideTopPopup pop it themselves.
+            ' IsShown is already False when Closing handlers run. The surface also leaves
+            ' PopupManager, whoever hides it, so a hidden popup no longer takes the keys.
             bIsShown = False
             RaiseEvent Closing(Me, System.EventArgs.Empty)
             Hide()
+            ToolkitManager.GetInstance.PopupManager.RemovePopup(Me)
         End Sub
 
         Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams
@@ -495,6 +524,21 @@ Namespace Widgets
             TryRemoveMessageFilter()
         End Sub
 
+        ''' <summary>
+        ''' Takes a surface that was hidden by itself or its popup off the stack, and drops the
+        ''' filter when nothing is left.
+        ''' </summary>
+        Friend Sub RemovePopup(ByVal sender As PopupHostSurface)
+            If Contains(sender) Then
+                Dim aKept() As PopupHostSurface = Me.Where(Function(p) p IsNot sender).Reverse().ToArray()
+                Clear()
+                For Each p As PopupHostSurface In aKept
+                    Push(p)
+                Next
+                TryRemoveMessageFilter()
+            End If
+        End Sub
+
         Friend Sub AddPopup(ByVal sender As PopupHostSurface)
             Push(sender)
             ' Popups in design mode never install the filter.
@@ -561,8 +605,7 @@ Namespace Widgets
                 If Me.Peek.Bounds.Contains(mousePos) Then
                     Exit While
                 Else
-                    Me.Peek.HidePopup()
-                    Me.Pop()
+                    Me.Pop().HidePopup()
                 End If
             End While
             TryRemoveMessageFilter()
@@ -572,8 +615,7 @@ Namespace Widgets
         Friend Sub HideTopPopup()
             ' Does nothing when no popup is open.
             If Me.Count > 0 Then
-                Me.Peek.HidePopup()
-                Me.Pop()
+                Me.Pop().HidePopup()
             End If
         End Sub
 
@@ -595,36 +637,32 @@ Namespace Widgets
                 Case Win32.WM_LBUTTONDOWN, Win32.WM_RBUTTONDOWN, Win32.WM_MBUTTONDOWN, Win32.WM_NCLBUTTONDOWN, Win32.WM_NCMBUTTONDOWN, Win32.WM_NCRBUTTONDOWN
                     DoHideChildPopupHostSurfaces()
                 Case Win32.WM_MOUSEWHEEL
-                    ' The wheel goes to the popup under the cursor and is not swallowed.
+                    ' The wheel goes to the popup under the cursor and is not swallowed. Its delta is
+                    ' the high word of WParam.
                     Dim oElem As PopupHostSurface = GetPopupHostSurfaceAtPosition(Cursor.Position)
                     If Not oElem Is Nothing AndAlso Not oElem.MainContainer Is Nothing Then
-                        CType(oElem.MainContainer, ContainerBase).OnMouseWheel(New MouseEventArgs(MouseButtons.None, 0, Cursor.Position.X, Cursor.Position.Y, m.WParam.ToInt32))
+                        CType(oElem.MainContainer, ContainerBase).OnMouseWheel(New MouseEventArgs(MouseButtons.None, 0, Cursor.Position.X, Cursor.Position.Y, m.WParam.ToInt32 >> 16))
                     End If
                 Case Win32.WM_KEYDOWN, Win32.WM_SYSKEYDOWN
                     ' The virtual key is combined with the current modifier state before testing.
                     Dim mkeys As Keys = CType(CInt(m.WParam) Or CInt(Control.ModifierKeys), Keys)
 
-                    If (mkeys And Keys.Escape) = Keys.Escape Then
-                        ' Escape closes only the top popup and is consumed.
-                        If Me.Count > 0 Then
-                            Peek.HidePopup()
-                            Pop()
-                            Return True
-                        End If
-                    Else
-                        ' Any other key is forwarded to the top popup and consumed while the
-                        ' filter is installed, whether or not a popup is open.
-                        If Count > 0 Then
-                            Peek.ProcessKeyDown(New KeyEventArgs(mkeys))
-                        End If
+                    'Check if there is active tooltip: F1 asks for its contextual help
+                    If Not oToolTipedWidget Is Nothing AndAlso (mkeys And Keys.KeyCode) = Keys.F1 Then
+                        RaiseEvent ContextualHelpRequested(oToolTipedWidget.ToolTip)
                         Return True
                     End If
 
-                    'Check if there is active tooltip
-                    If Not oToolTipedWidget Is Nothing Then
-                        If (mkeys And Keys.F1) = Keys.F1 Then
-                            RaiseEvent ContextualHelpRequested(oToolTipedWidget.ToolTip)
+                    If (mkeys And Keys.KeyCode) = Keys.Escape Then
+                        ' Escape closes only the top popup and is consumed.
+                        If Me.Count > 0 Then
+                            Pop().HidePopup()
+                            Return True
                         End If
+                    ElseIf Count > 0 Then
+                        ' Any other key is forwarded to the top popup and consumed while a popup
+                        ' is open.
+                        Peek.ProcessKeyDown(New KeyEventArgs(mkeys))
                         Return True
                     End If
 

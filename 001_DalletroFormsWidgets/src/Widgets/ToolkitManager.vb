@@ -41,6 +41,8 @@ Namespace Widgets
             ' The renderer's RedrawNeeded is relayed as this manager's event. Widgets then
             ' subscribe to the manager rather than to a renderer.
             AddHandler Me.oRenderer.RedrawNeeded, AddressOf FireRedrawNeeded
+            ' The popup manager's F1 request is relayed the same way.
+            AddHandler Me.oPopupManager.ContextualHelpRequested, Sub(oTip) RaiseEvent ContextualHelpRequested(oTip)
         End Sub
 
         Private Sub FireRedrawNeeded()

@@ -1,0 +1,252 @@
+Imports Application = System.Windows.Forms.Application
+Imports Cursor = System.Windows.Forms.Cursor
+Imports Form = System.Windows.Forms.Form
+Imports Keys = System.Windows.Forms.Keys
+Imports Message = System.Windows.Forms.Message
+Imports Dalletro.Forms.Common
+Imports Dalletro.Forms.Widgets.Widgets.Ribbon
+
+''' <summary>
+''' Popups, menus, tooltips, key tips and animations (jobs E1-E18). Popups are real top-level
+''' windows under Xvfb; what needs a nested widget's BoundsInSurface (a hidden string) is followed
+''' up to that call.
+''' </summary>
+Public Class PopupTests
+    Implements IDisposable
+
+    Private ReadOnly oManager As PopupManager = ToolkitManager.GetInstance.PopupManager
+    Private ReadOnly oOwner As Form
+
+    Public Sub New()
+        AnswerPromptsNo()
+        oOwner = New Form() With {.StartPosition = Windows.Forms.FormStartPosition.Manual, .Location = New Point(20, 20), .ClientSize = New Size(300, 200)}
+        oOwner.Show()
+        oOwner.Activate()
+        Pump(50)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oManager.HideAllPopups()
+        oManager.UpdateTooltip(Nothing)
+        oOwner.Close()
+        Pump(20)
+    End Sub
+
+    Private Shared Sub Pump(ByVal iMilliseconds As Integer)
+        Dim oWatch As Stopwatch = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop While oWatch.ElapsedMilliseconds < iMilliseconds
+    End Sub
+
+    ''' <summary>A message as the application's message loop hands it to the filters.</summary>
+    Private Shared Function Filter(ByVal oFilter As Windows.Forms.IMessageFilter, ByVal iMsg As Integer, ByVal iWParam As Integer) As Boolean
+        Dim m As Message = Message.Create(IntPtr.Zero, iMsg, New IntPtr(iWParam), IntPtr.Zero)
+        Return oFilter.PreFilterMessage(m)
+    End Function
+
+    Private Shared Function ShownPopup(ByVal oAt As Point) As Popup
+        Dim oPopup As New Popup()
+        oPopup.ShowPopup(oAt, IntPtr.Zero, True, PopupProjection.Bottom)
+        Return oPopup
+    End Function
+
+    ''' <summary>A menu as a program builds it, laid out as its first paint would, not shown.</summary>
+    Private Shared Function Menu(ByVal ParamArray aItems As WidgetBase()) As Popup
+        Dim oPopup As New Popup() With {.Font = Windows.Forms.Control.DefaultFont, .LayoutType = StackLayoutType.Vertical}
+        oPopup.Children.AddRange(aItems)
+        oPopup.SetBoundsCore(0, 0, 160, 120, Windows.Forms.BoundsSpecified.All)
+        LayOut(oPopup)
+        Return oPopup
+    End Function
+
+    Private Shared Sub Press(ByVal oMenu As Popup, ByVal eKey As Keys)
+        oMenu.OnKeyDown(New Windows.Forms.KeyEventArgs(eKey))
+    End Sub
+
+    <Fact>
+    Public Sub E1_ShowPopupIsTopLevelWithoutFocus()
+        Dim oPopup As New Popup()
+        Dim oEvents As New List(Of String)
+        AddHandler oPopup.Opening, Sub() oEvents.Add("Opening")
+        AddHandler oPopup.Opened, Sub() oEvents.Add("Opened")
+        AddHandler oPopup.Closing, Sub() oEvents.Add("Closing")
+        AddHandler oPopup.Closed, Sub() oEvents.Add("Closed")
+        oPopup.ShowPopup(New Point(400, 300), oOwner.Handle, True, PopupProjection.Bottom)
+        Pump(100)
+        Dim oHost As PopupHostSurface = oPopup.GetPopupHost()
+        Assert.True(oPopup.IsShown AndAlso oHost.Visible)
+        Assert.Null(oHost.Parent)
+        Assert.Equal(New Point(400, 300), oHost.PointToScreen(Point.Empty))
+        Assert.True(oOwner.ContainsFocus)
+        Assert.Same(oHost, oManager.Peek())
+        oPopup.HidePopup()
+        Pump(50)
+        Assert.False(oPopup.IsShown OrElse oHost.Visible)
+        Assert.Equal({"Opening", "Opened", "Closing", "Closed"}, oEvents)
+        Assert.Empty(oManager)
+    End Sub
+
+    <Fact>
+    Public Sub E2_PopupsCloseOnOutsideClickEscapeAndDeactivation()
+        Dim oMenu As Popup = ShownPopup(New Point(400, 300))
+        Dim oSubMenu As Popup = ShownPopup(New Point(500, 300))
+        Cursor.Position = New Point(405, 305)
+        Assert.False(Filter(oManager, Win32.WM_LBUTTONDOWN, 1))
+        Assert.True(oMenu.IsShown)
+        Assert.False(oSubMenu.IsShown OrElse oSubMenu.GetPopupHost().Visible)
+        Assert.True(Filter(oManager, Win32.WM_KEYDOWN, Keys.Escape))
+        Assert.False(oMenu.IsShown)
+        oMenu.ShowPopup(New Point(400, 300), IntPtr.Zero, True, PopupProjection.Bottom)
+        Win32.SendMessage(oMenu.GetPopupHost().Handle, &H1C, IntPtr.Zero, IntPtr.Zero) ' WM_ACTIVATEAPP: the application loses activation
+        Pump(50)
+        Assert.False(oMenu.IsShown OrElse oMenu.GetPopupHost().Visible)
+        Assert.Empty(oManager)
+    End Sub
+
+    <Fact>
+    Public Sub E3_PopupKeyboardMovesEntersAndLeaves()
+        Dim oOpen As New Widgets.MenuItem("Open"), oSave As New Widgets.MenuItem("Save"), oRecent As New Widgets.MenuItem("Recent")
+        Dim oRecentMenu As New Popup()
+        oRecent.DropDown = oRecentMenu
+        Dim oMenu As Popup = Menu(oOpen, oSave, oRecent)
+        Dim sClicked As String = Nothing
+        AddHandler oOpen.Click, Sub() sClicked = "Open"
+        Press(oMenu, Keys.Down)
+        Press(oMenu, Keys.Down)
+        Assert.Equal(WidgetState.Hot, oSave.State)
+        Press(oMenu, Keys.Up)
+        Assert.Equal(WidgetState.Hot, oOpen.State)
+        Assert.Equal(WidgetState.Normal, oSave.State)
+        Press(oMenu, Keys.Enter)
+        Assert.Equal("Open", sClicked)
+        Press(oMenu, Keys.Down)
+        Press(oMenu, Keys.Down)
+        ' Right opens the submenu beside its item: placing it reads the item's BoundsInSurface.
+        Assert.Throws(Of MissingMemberException)(Sub() Press(oMenu, Keys.Right))
+        oRecentMenu.ShowPopup(New Point(400, 300), IntPtr.Zero, True, PopupProjection.Right)
+        Press(oRecentMenu, Keys.Left)
+        Assert.False(oRecentMenu.IsShown)
+    End Sub
+
+    <Fact>
+    Public Sub E4_MenuItemDrawsIconCheckAndArrowAndItsClickClosesPopups()
+        Dim oIcon As New Bitmap(16, 16)
+        Using g As Graphics = Graphics.FromImage(oIcon)
+            g.Clear(Color.Red)
+        End Using
+        Dim oItem As New Widgets.MenuItem("Bold") With {.Font = Windows.Forms.Control.DefaultFont, .Image = oIcon, .Checked = True}
+        Dim iPlainWidth As Integer = oItem.GetPreferedSize(Nothing).Width
+        oItem.DropDown = New Popup()
+        Assert.Equal(iPlainWidth + 12, oItem.GetPreferedSize(Nothing).Width)
+        oItem.SetBounds(0, 0, 150, 22, Windows.Forms.BoundsSpecified.All)
+        Assert.Equal(New Rectangle(1, 1, 20, 20), oItem.CheckBounds)
+        Using oBitmap As New Bitmap(150, 22), g As Graphics = Graphics.FromImage(oBitmap)
+            g.Clear(Color.White)
+            oItem.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 150, 22), ToolkitManager.GetInstance.Renderer))
+            Assert.Equal(Color.Red.ToArgb(), oBitmap.GetPixel(10, 10).ToArgb())
+            Assert.Equal(Color.FromArgb(255, 227, 149).ToArgb(), oBitmap.GetPixel(19, 12).ToArgb())
+            Assert.True(oBitmap.GetPixel(140, 11).GetBrightness() < 0.5F)
+        End Using
+
+        Dim oOpen As Popup = ShownPopup(New Point(400, 300))
+        Dim oCopy As New Widgets.MenuItem("Copy")
+        Dim oMenu As Popup = Menu(oCopy)
+        Dim bClicked As Boolean
+        AddHandler oCopy.Click, Sub() bClicked = True
+        oMenu.OnMouseDown(MouseAt(10, 5))
+        oMenu.OnMouseUp(MouseAt(10, 5))
+        Assert.True(bClicked)
+        Assert.False(oOpen.IsShown)
+        Assert.Empty(oManager)
+    End Sub
+
+    <Fact>
+    Public Sub E5_SubmenuOpensAfterHoverDelay()
+        Dim oSibling As Popup = ShownPopup(New Point(600, 300))
+        Dim oRecent As New Widgets.MenuItem("Recent") With {.DropDown = New Popup()}
+        Dim oMenu As Popup = Menu(oRecent)
+        Dim oError As Exception = Nothing
+        Dim oCatch As New Threading.ThreadExceptionEventHandler(Sub(s, e) oError = e.Exception)
+        Cursor.Position = New Point(5, 5)
+        oMenu.OnMouseMove(MouseAt(10, 5, Windows.Forms.MouseButtons.None))
+        oMenu.OnMouseMove(MouseAt(10, 60, Windows.Forms.MouseButtons.None))
+        Pump(700)
+        Assert.True(oSibling.IsShown)
+        oMenu.OnMouseMove(MouseAt(10, 5, Windows.Forms.MouseButtons.None))
+        AddHandler Application.ThreadException, oCatch
+        Try
+            Pump(700)
+        Catch ex As Exception
+            oError = ex
+        Finally
+            RemoveHandler Application.ThreadException, oCatch
+        End Try
+        Assert.False(oSibling.IsShown)
+        ' The submenu is placed beside its item: that reads the item's BoundsInSurface.
+        Assert.IsType(Of MissingMemberException)(oError)
+    End Sub
+
+    <Fact>
+    Public Sub E6_RibbonActionMenuItemFollowsTheRibbon()
+        Dim oRibbon As New Ribbon() With {.Qat = New QAT(), .PageSwitcher = New RibbonPageSwitcher()}
+        Dim oMinimize As New RibbonActionMenuItem() With {.Text = "Minimize", .Action = RibbonMenuItemAction.MinimizeRibbon, .Ribbon = oRibbon}
+        Dim oBelow As New RibbonActionMenuItem() With {.Text = "Below", .Action = RibbonMenuItemAction.ShowBelow, .Ribbon = oRibbon}
+        Dim oMenu As Popup = Menu(oMinimize, oBelow)
+        Press(oMenu, Keys.Down)
+        Press(oMenu, Keys.Enter)
+        Assert.True(oMinimize.Checked)
+        Assert.False(oRibbon.PageSwitcher.Visible)
+        Press(oMenu, Keys.Down)
+        Press(oMenu, Keys.Enter)
+        Assert.True(oBelow.Checked)
+        Assert.Equal(QatPosition.Below, oRibbon.QatPosition)
+        Press(oMenu, Keys.Up)
+        Press(oMenu, Keys.Enter)
+        Assert.False(oMinimize.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub E7_HeadingAndSeparatorStackButTakeNoSelection()
+        Dim oHeading As New MenuHeading() With {.Text = "Recent"}
+        Dim oFirst As New Widgets.MenuItem("One"), oSecond As New Widgets.MenuItem("Two")
+        Dim oSeparator As New MenuSeparator()
+        Dim oMenu As Popup = Menu(oHeading, oFirst, oSeparator, oSecond)
+        Assert.Equal({17, 22, 3, 22}, {oHeading.Bounds.Height, oFirst.Bounds.Height, oSeparator.Bounds.Height, oSecond.Bounds.Height})
+        Assert.Equal(oFirst.Bounds.Bottom, oSeparator.Bounds.Top)
+        Press(oMenu, Keys.Down)
+        Assert.Equal(WidgetState.Hot, oFirst.State)
+        Press(oMenu, Keys.Down)
+        Assert.Equal(WidgetState.Hot, oSecond.State)
+    End Sub
+
+    <Fact>
+    Public Sub E8_ContextMenuShowsAtTheCursor()
+        Dim oButton As New Button() With {.ContextMenu = New ContextMenu()}
+        Cursor.Position = New Point(250, 260)
+        oButton.ContextMenu.ShowPopup(Cursor.Position, IntPtr.Zero, True, PopupProjection.Bottom)
+        Pump(50)
+        Assert.True(oButton.ContextMenu.GetPopupHost().Visible)
+        Assert.Equal(Cursor.Position, oButton.ContextMenu.GetPopupHost().PointToScreen(Point.Empty))
+        Assert.True(oOwner.ContainsFocus)
+    End Sub
+
+    <Fact>
+    Public Sub E9_WheelGoesToThePopupUnderTheCursor()
+        Dim oLeftLabel As New Label() With {.Text = "Left"}, oRightLabel As New Label() With {.Text = "Right"}
+        Dim oLeft As Popup = Menu(oLeftLabel), oRight As Popup = Menu(oRightLabel)
+        oLeft.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
+        oRight.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
+        Dim iLeftDelta, iRightDelta As Integer
+        AddHandler oLeftLabel.MouseWheel, Sub(s, e) iLeftDelta = e.Delta
+        AddHandler oRightLabel.MouseWheel, Sub(s, e) iRightDelta = e.Delta
+        oLeft.ShowPopup(New Point(400, 300), IntPtr.Zero, True, PopupProjection.Bottom)
+        oRight.ShowPopup(New Point(600, 300), IntPtr.Zero, True, PopupProjection.Bottom)
+        Cursor.Position = New Point(410, 305)
+        Assert.False(Filter(oManager, Win32.WM_MOUSEWHEEL, -120 << 16))
+        oManager.HideAllPopups()
+        Assert.Equal(-120, iLeftDelta)
+        Assert.Equal(0, iRightDelta)
+    End Sub
+End Class
