@@ -249,4 +249,205 @@ Public Class PopupTests
         Assert.Equal(-120, iLeftDelta)
         Assert.Equal(0, iRightDelta)
     End Sub
+
+    Private Shared Function LParam(ByVal x As Integer, ByVal y As Integer) As IntPtr
+        Return New IntPtr((y << 16) Or x)
+    End Function
+
+    <Fact>
+    Public Sub E10_ResizeGripResizesThePopupAndItsWidget()
+        Dim oGallery As New Gallery() With {.CurrentSize = New Size(300, 100)}
+        Dim oPopup As New Popup() With {.ResizableWidget = oGallery}
+        oPopup.ShowPopup(New Point(400, 300), IntPtr.Zero, True, New Size(300, 120), PopupProjection.Bottom)
+        Dim oHost As PopupHostSurface = oPopup.GetPopupHost()
+        Assert.Equal(PopupResizeType.Both, oHost.ResizeType)
+        Win32.SendMessage(oHost.Handle, &H201, New IntPtr(1), LParam(290, 115)) ' WM_LBUTTONDOWN on the grip
+        Win32.SendMessage(oHost.Handle, &H200, New IntPtr(1), LParam(320, 135)) ' WM_MOUSEMOVE, button down
+        Win32.SendMessage(oHost.Handle, &H202, IntPtr.Zero, LParam(320, 135))   ' WM_LBUTTONUP
+        Win32.SendMessage(oHost.Handle, &H200, IntPtr.Zero, LParam(350, 150))
+        Assert.Equal(New Size(330, 140), oHost.Size)
+        Assert.Equal(New Size(330, 120), oGallery.CurrentSize)
+    End Sub
+
+    Private Shared Function ToolTipWindowShown() As ToolTipWindow
+        Return Application.OpenForms.OfType(Of ToolTipWindow)().FirstOrDefault(Function(f) f.Visible)
+    End Function
+
+    <Fact>
+    Public Sub E11_SuperToolTipShowsAfterHoverWithoutFocus()
+        Dim oTip As New SuperToolTipItem("Paste", "Paste the clipboard.", Nothing, Nothing)
+        Dim oButton As New Button() With {.Text = "Paste", .Font = Windows.Forms.Control.DefaultFont, .ToolTip = oTip}
+        oButton.SetBounds(0, 0, 60, 22, Windows.Forms.BoundsSpecified.All)
+        Cursor.Position = New Point(200, 200)
+        oButton.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
+        Pump(400)
+        Assert.Null(ToolTipWindowShown())
+        Pump(700)
+        Dim oWindow As ToolTipWindow = ToolTipWindowShown()
+        Assert.Same(oTip, oWindow.ToolTip)
+        Assert.Equal(New Point(200, 220), oWindow.Location)
+        Assert.False(oWindow.Size.IsEmpty)
+        ' The owner stays the active form (under Mono the tip's window still gets the keyboard focus).
+        Assert.Same(oOwner, Form.ActiveForm)
+        oButton.OnMouseLeave()
+        Assert.Null(ToolTipWindowShown())
+    End Sub
+
+    <Fact>
+    Public Sub E12_F1OnAToolTipedWidgetAsksForContextualHelp()
+        Dim oTip As New SuperToolTipItem("Paste", "Paste the clipboard.", "Press F1 for help.", Nothing) With {.ContextualHelpId = "paste"}
+        Dim oButton As New Button() With {.Text = "Paste", .Font = Windows.Forms.Control.DefaultFont, .ToolTip = oTip}
+        oButton.SetBounds(0, 0, 60, 22, Windows.Forms.BoundsSpecified.All)
+        Dim oAsked As SuperToolTipItem = Nothing
+        Dim oHandler As New ToolkitManager.ContextualHelpRequestedEventHandler(Sub(t) oAsked = t)
+        AddHandler ToolkitManager.GetInstance.ContextualHelpRequested, oHandler
+        Try
+            oButton.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
+            Assert.False(Filter(oManager, Win32.WM_KEYDOWN, Keys.A))
+            Assert.Null(oAsked)
+            Assert.True(Filter(oManager, Win32.WM_KEYDOWN, Keys.F1))
+            Assert.Same(oTip, oAsked)
+        Finally
+            RemoveHandler ToolkitManager.GetInstance.ContextualHelpRequested, oHandler
+            oButton.OnMouseLeave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub E17_FadeAnimationRunsTheHoverInAndOut()
+        Dim oButton As New Button() With {.Text = "Fade", .Font = Windows.Forms.Control.DefaultFont}
+        oButton.SetBounds(0, 0, 60, 22, Windows.Forms.BoundsSpecified.All)
+        oButton.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
+        Dim oFade As Animation.FadeAnimation = Assert.IsType(Of Animation.FadeAnimation)(oButton.CurrentAnimation)
+        Assert.Equal(Animation.AnimationEvent.ToHot, oFade.AnimationSource)
+        Assert.Equal(26, oFade.HotTransparency)
+        Pump(400)
+        Assert.True(oFade.HasFinished)
+        Assert.Equal(255, oFade.HotTransparency)
+        Using oBitmap As New Bitmap(60, 22), g As Graphics = Graphics.FromImage(oBitmap)
+            oButton.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 60, 22), ToolkitManager.GetInstance.Renderer))
+        End Using
+        Assert.Null(oButton.CurrentAnimation)
+        oButton.OnMouseLeave()
+        oFade = oButton.CurrentAnimation
+        Assert.Equal(Animation.AnimationEvent.FromHot, oFade.AnimationSource)
+        Pump(400)
+        Assert.Equal(0, oFade.HotTransparency)
+    End Sub
+
+    <Fact>
+    Public Sub E18_ScrollAnimationMovesTheListByItsWholeStep()
+        Dim oList As New RecentDocumentsList() With {.Font = Windows.Forms.Control.DefaultFont}
+        For i As Integer = 1 To 6
+            oList.Documents.Add(New RecentDocument("Document" & i & ".txt"))
+        Next
+        oList.SetBoundsCore(0, 0, 200, 60, Windows.Forms.BoundsSpecified.All)
+        LayOut(oList)
+        Dim oFirst As WidgetBase = oList.GetContentWidgets()(0)
+        Dim iTop As Integer = oFirst.Bounds.Top
+        oList.OnMouseDown(MouseAt(100, 56))
+        oList.OnMouseUp(MouseAt(100, 56))
+        Assert.Equal(iTop - 6, oFirst.Bounds.Top)
+        Pump(300)
+        Assert.Equal(iTop - 18, oFirst.Bounds.Top)
+    End Sub
+
+    ''' <summary>
+    ''' A ribbon on a live surface, its parts joined by their properties. Its tab button sits in the
+    ''' tab bar (nested: its key-tip bounds need the hidden string); the application button is
+    ''' placed by its own bounds.
+    ''' </summary>
+    Private Function KeyTipRibbon(ByRef oPage As RibbonGroupContainer) As Ribbon
+        Dim oSurface As HostSurface = NewSurface(New GradientPanel())
+        Dim oRibbon As New Ribbon() With {.Qat = New QAT(), .AppButton = New ApplicationButton() With {.QuickAccessKey = "F", .Font = Windows.Forms.Control.DefaultFont}, .TabBar = New RibbonTabBar(), .PageSwitcher = New RibbonPageSwitcher()}
+        oPage = New RibbonGroupContainer() With {.Text = "Home"}
+        oRibbon.PageSwitcher.Children.Add(oPage)
+        oPage.Activate()
+        oRibbon.HostSurface = oSurface
+        oRibbon.SetBoundsCore(0, 0, 300, 140, Windows.Forms.BoundsSpecified.All)
+        oRibbon.AppButton.SetBounds(40, 0, 20, 20, Windows.Forms.BoundsSpecified.All)
+        AddHandler oOwner.Disposed, Sub() oSurface.FindForm().Close()
+        Return oRibbon
+    End Function
+
+    Private Shared Function KeyTips(ByVal oRibbon As Ribbon) As KeyTipManager
+        Return GetType(Ribbon).GetField("oKeyTipManager", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oRibbon)
+    End Function
+
+    <Fact>
+    Public Sub E13_AltShowsKeyTipsOverTheRibbon()
+        Dim oPage As RibbonGroupContainer = Nothing
+        Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
+        oRibbon.ShowKeyTips()
+        Pump(50)
+        Dim oTips As KeyTipManager = KeyTips(oRibbon)
+        Assert.Equal(KeyTipsMode.Ribbon, oTips.Mode)
+        Dim oTip As KeyTip = Assert.Single(oTips)
+        Assert.Equal("F", oTip.Text)
+        Assert.Same(oRibbon.AppButton, oTip.RelatedWidget)
+        Assert.Equal(New Point(42, 2), oTip.Bounds.Location)
+        Assert.True(oPage.RelatedTabButton.Selected)
+        Assert.True(oRibbon.HostSurface.FindForm().ContainsFocus)
+    End Sub
+
+    <Fact>
+    Public Sub E14_LetterActivatesItsTipAndEscapeStepsBack()
+        Dim oPage As RibbonGroupContainer = Nothing
+        Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
+        Dim oTips As KeyTipManager = KeyTips(oRibbon)
+        oRibbon.ShowKeyTips()
+        Assert.False(Filter(oTips, Win32.WM_KEYDOWN, Keys.Q))
+        Assert.Equal(KeyTipsMode.Ribbon, oTips.Mode)
+        Assert.True(Filter(oTips, Win32.WM_KEYDOWN, Keys.F))
+        Assert.Equal(KeyTipsMode.None, oTips.Mode)
+        Assert.Empty(oTips)
+        oRibbon.ShowKeyTips()
+        Assert.True(Filter(oTips, Win32.WM_KEYDOWN, Keys.Escape))
+        Assert.Equal(KeyTipsMode.None, oTips.Mode)
+    End Sub
+
+    <Fact>
+    Public Sub E15_ArrowsWalkTabsAndApplicationButton()
+        Dim oPage As RibbonGroupContainer = Nothing
+        Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
+        Dim oTips As KeyTipManager = KeyTips(oRibbon)
+        oRibbon.ShowKeyTips()
+        Assert.True(Filter(oTips, Win32.WM_KEYDOWN, Keys.Right))
+        Assert.Equal(KeyTipsMode.Keyboard, oTips.Mode)
+        Assert.True(oRibbon.AppButton.Selected)
+        Assert.False(oPage.RelatedTabButton.Selected)
+        Assert.True(Filter(oTips, Win32.WM_KEYDOWN, Keys.Right))
+        Assert.True(oPage.RelatedTabButton.Selected)
+        Assert.True(Filter(oTips, Win32.WM_KEYDOWN, Keys.Left))
+        Assert.True(oRibbon.AppButton.Selected)
+        Assert.False(Filter(oTips, Win32.WM_KEYDOWN, Keys.Enter))
+        Assert.Equal(KeyTipsMode.None, oTips.Mode)
+        Assert.False(oRibbon.AppButton.Selected)
+    End Sub
+
+    <Fact>
+    Public Sub E16_ClickOrDeactivationCancelsKeyTips()
+        Dim oPage As RibbonGroupContainer = Nothing
+        Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
+        Dim oTips As KeyTipManager = KeyTips(oRibbon)
+        oRibbon.ShowKeyTips()
+        Assert.False(Filter(oTips, Win32.WM_LBUTTONDOWN, 1))
+        Assert.Equal(KeyTipsMode.None, oTips.Mode)
+        oRibbon.ShowKeyTips()
+        oRibbon.IsFormActive = False
+        Assert.Equal(KeyTipsMode.None, oTips.Mode)
+    End Sub
+
+    <Fact>
+    Public Sub PopupOrderFollowsTheOpeningOrder()
+        Dim oMenu As Popup = ShownPopup(New Point(400, 300))
+        Dim oSubMenu As Popup = ShownPopup(New Point(500, 300))
+        Assert.True(oManager.ComparePopupOrder(oMenu, oSubMenu))
+        Assert.False(oManager.ComparePopupOrder(oSubMenu, oMenu))
+        Assert.False(oManager.ComparePopupOrder(oMenu, New Button()))
+        Assert.True(oManager.IsWidgetInPopup(oSubMenu))
+        oManager.HideTopPopup()
+        Assert.False(oManager.IsWidgetInPopup(oSubMenu))
+        Assert.True(oMenu.IsShown)
+    End Sub
 End Class
