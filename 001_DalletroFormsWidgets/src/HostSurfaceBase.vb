@@ -70,7 +70,7 @@ Public MustInherit Class HostSurfaceBase
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
         If e.KeyCode = Keys.Tab Then
             If Me.oFocusedWidget Is Nothing Then
-                Me.SetFocusedWidget(Me.oParentContainer.GetFirstChildWidgetInTabOrder(False))
+                Me.SetFocusedWidget(Me.oParentContainer.GetNextWidget(Nothing, False))
             Else
                 ' Moves within the focused widget's own container, not the whole tree.
                 Dim oNextWidget As WidgetBase = Me.oFocusedWidget.ParentContainer.GetNextWidget(Me.oFocusedWidget, False)
@@ -171,7 +171,7 @@ Public MustInherit Class HostSurfaceBase
     Protected Overrides Sub OnGotFocus(e As EventArgs)
         ' Focus always restarts at the first widget in tab order, not the widget focused
         ' before. oParentContainer must be set.
-        Me.oFocusedWidget = Me.oParentContainer.GetFirstChildWidgetInTabOrder(False)
+        Me.oFocusedWidget = Me.oParentContainer.GetNextWidget(Nothing, False)
         If Me.oFocusedWidget IsNot Nothing Then
             Me.oFocusedWidget.OnGotFocus()
         End If

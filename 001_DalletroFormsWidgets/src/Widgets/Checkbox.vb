@@ -15,8 +15,8 @@ Namespace Widgets
         End Sub
 
         ''' <summary>
-        ''' Filled by FigureOutCheckRect during GetPreferedSize. It is read for drawing and for the
-        ''' key tip position.
+        ''' Filled by FigureOutCheckRect during GetPreferedSize and InternalLayout. It is read for
+        ''' drawing and for the key tip position.
         ''' </summary>
         Protected oCheckRect As Rectangle
 
@@ -204,6 +204,16 @@ Namespace Widgets
                 oSize = getImagesSize()
             End If
             oCheckRect = New Rectangle(oBoundsWithoutPadding.Left, CInt(oBoundsWithoutPadding.Top + (oBoundsWithoutPadding.Height - oSize.Height) / 2), oSize.Width, oSize.Height)
+        End Sub
+
+        ''' <summary>
+        ''' The box is placed once the bounds are laid out; the text starts after the box and its 3 px
+        ''' gap.
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            MyBase.InternalLayout(g)
+            FigureOutCheckRect()
+            oTextBounds = New Rectangle(oCheckRect.Right + 3, oTextBounds.Top, oTextBounds.Right - oCheckRect.Right - 3, oTextBounds.Height)
         End Sub
 
         Protected Sub DrawCheckBox(ByVal e As PaintWidgetArgs)

@@ -73,7 +73,7 @@ Public Class ContainerBase
 
     Public Function HasFocusableChild() As Boolean
         For Each oWidget As WidgetBase In oChildren
-            If oWidget.CanSelect Then Return True
+            If CanGetFocus(oWidget) Then Return True
         Next
         Return False
     End Function
@@ -157,8 +157,13 @@ Public Class ContainerBase
         Return oCurrentTopRanking
     End Function
 
+    ''' <summary>
+    ''' A container that takes no focus itself (a Panel, a GroupBox) is still a tab stop while one
+    ''' of its children is; GetNextWidget enters it.
+    ''' </summary>
     Protected Function CanGetFocus(ByVal oWidget As WidgetBase) As Boolean
-        Return oWidget.CanFocus And oWidget.Visible And oWidget.Enabled
+        Dim oInner As ContainerBase = TryCast(oWidget, ContainerBase)
+        Return (oWidget.CanFocus OrElse (oInner IsNot Nothing AndAlso oInner.HasFocusableChild())) And oWidget.Visible And oWidget.Enabled
     End Function
 
     ''' <summary>
@@ -221,7 +226,11 @@ Public Class ContainerBase
     ''' </summary>
     Public Overridable Function GetNextWidget(ByVal oStartWidget As WidgetBase, ByVal bForward As Boolean) As WidgetBase
         If oStartWidget Is Nothing Then
-            Return GetFirstChildWidgetInTabOrder(bForward)
+            Dim oFirst As WidgetBase = GetFirstChildWidgetInTabOrder(bForward)
+            If oFirst IsNot Nothing AndAlso Not oFirst.CanFocus AndAlso TypeOf oFirst Is ContainerBase Then
+                Return DirectCast(oFirst, ContainerBase).GetNextWidget(Nothing, bForward)
+            End If
+            Return oFirst
         End If
         Dim iStartIndex As Integer = oChildren.IndexOf(oStartWidget)
         Dim oNextChild As WidgetBase = GetNextTabWidgetInCollection(oStartWidget, bForward)
@@ -236,7 +245,7 @@ Public Class ContainerBase
             If Not oContainer Is Nothing Then
                 Return oContainer.GetNextWidget(Me, bForward)
             Else
-                Return GetFirstChildWidgetInTabOrder(bForward)
+                Return GetNextWidget(Nothing, bForward)
             End If
         End If
     End Function

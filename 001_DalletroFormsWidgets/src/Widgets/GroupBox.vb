@@ -39,6 +39,15 @@ Public Class GroupBox
         End Set
     End Property
 
+    ''' <summary>
+    ''' The caption tab is sized to the text, with the image and its 2 px gap before it.
+    ''' </summary>
+    Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+        If Font IsNot Nothing Then oCaptionSize = TextRenderer.MeasureText(Text, Font)
+        If oImage IsNot Nothing Then oCaptionSize = New Size(oCaptionSize.Width + oImage.Width + 2, Math.Max(oCaptionSize.Height, oImage.Height))
+        MyBase.InternalLayout(g)
+    End Sub
+
     Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
         e.Renderer.DrawGroupBoxForeground(e.Graphics, Me)
     End Sub

@@ -45,11 +45,22 @@ Namespace Widgets
       End Using
     End Sub
 
+    ''' <summary>
+    ''' The icon is drawn 2 px inside the margins; the text takes the padded area to its right.
+    ''' </summary>
+    Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+      MyBase.InternalLayout(g)
+      Using icon As Bitmap = System.Drawing.Image.FromStream(GetType(ToolboxImages).Assembly.GetManifestResourceStream("Dalletro.Forms.Widgets.Widgets.hp2.png"))
+        mIconBounds = New Rectangle(oBoundsWithoutMargins.Left + 2, oBoundsWithoutMargins.Top + 2, icon.Width, icon.Height)
+      End Using
+      mTextBounds = Rectangle.FromLTRB(Math.Max(oBoundsWithoutPadding.Left, mIconBounds.Right + 2), oBoundsWithoutPadding.Top, oBoundsWithoutPadding.Right, oBoundsWithoutPadding.Bottom)
+    End Sub
+
     Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
       ' Loaded on every paint. The resource name must match the embedded name exactly, otherwise
       ' the stream is Nothing and FromStream throws.
       Dim icon As Bitmap = System.Drawing.Image.FromStream(GetType(ToolboxImages).Assembly.GetManifestResourceStream("Dalletro.Forms.Widgets.Widgets.hp2.png"))
-      e.Graphics.DrawImageUnscaled(icon, New Point(oBoundsWithoutMargins.Left + 2, oBoundsWithoutMargins.Top + 2))
+      e.Graphics.DrawImageUnscaled(icon, mIconBounds.Location)
 
       ' Always black, ignoring ForeColor.
       TextRenderer.DrawText(e.Graphics, Text, Font, mTextBounds, Color.Black, TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform)

@@ -19,6 +19,16 @@ Public Class Label
     Protected oImageBounds As Rectangle
 
     ''' <summary>
+    ''' The fields start at the defaults the attributes below declare.
+    ''' </summary>
+    Public Sub New()
+        oRelation = TextImageRelation.ImageBeforeText
+        oImageAlign = ContentAlignment.MiddleCenter
+        oTextAlign = ContentAlignment.MiddleCenter
+        bShowBorder = False
+    End Sub
+
+    ''' <summary>
     ''' A label never takes focus.
     ''' </summary>
     Public Overrides ReadOnly Property CanFocus() As Boolean
@@ -131,6 +141,48 @@ Public Class Label
         oResult.Height += oPadding.Vertical + oMargin.Vertical
         Return (oResult)
     End Function
+
+    ''' <summary>
+    ''' An AutoSize label that nothing else places (no dock, no container imposing the layout) takes
+    ''' its preferred size. The padded area is then shared by TextImageRelation: the image takes its
+    ''' own width (or height) at that side and the text the rest; Overlay gives both the whole area.
+    ''' oImageBounds is the image's own rectangle, placed in its part by ImageAlign.
+    ''' </summary>
+    Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+        If bAutoSize AndAlso oDock = DockStyle.None AndAlso (oContainer Is Nothing OrElse Not oContainer.ChildrenLayoutImposed) Then
+            Dim oPrefered As Size = GetPreferedSize(g)
+            If oPrefered <> oBounds.Size Then SetBoundsCore(oBounds.X, oBounds.Y, oPrefered.Width, oPrefered.Height, BoundsSpecified.Size)
+        End If
+        MyBase.InternalLayout(g)
+
+        Dim oPart As Rectangle = oBoundsWithoutPadding
+        oTextBounds = oBoundsWithoutPadding
+        If Image IsNot Nothing Then
+            If Not String.IsNullOrEmpty(Text) Then
+                Select Case oRelation
+                    Case TextImageRelation.ImageBeforeText
+                        oPart.Width = Image.Width
+                        oTextBounds = New Rectangle(oPart.Right, oPart.Top, oBoundsWithoutPadding.Width - Image.Width, oPart.Height)
+                    Case TextImageRelation.TextBeforeImage
+                        oPart = New Rectangle(oBoundsWithoutPadding.Right - Image.Width, oPart.Top, Image.Width, oPart.Height)
+                        oTextBounds.Width -= Image.Width
+                    Case TextImageRelation.ImageAboveText
+                        oPart.Height = Image.Height
+                        oTextBounds = New Rectangle(oPart.Left, oPart.Bottom, oPart.Width, oBoundsWithoutPadding.Height - Image.Height)
+                    Case TextImageRelation.TextAboveImage
+                        oPart = New Rectangle(oPart.Left, oBoundsWithoutPadding.Bottom - Image.Height, oPart.Width, Image.Height)
+                        oTextBounds.Height -= Image.Height
+                End Select
+            End If
+            ' ContentAlignment: &H222 are the Center values, &H444 Right, &H70 Middle, &H700 Bottom.
+            Dim iLeft As Integer = oPart.Left, iTop As Integer = oPart.Top
+            If (oImageAlign And &H222) <> 0 Then iLeft += (oPart.Width - Image.Width) \ 2
+            If (oImageAlign And &H444) <> 0 Then iLeft = oPart.Right - Image.Width
+            If (oImageAlign And &H70) <> 0 Then iTop += (oPart.Height - Image.Height) \ 2
+            If (oImageAlign And &H700) <> 0 Then iTop = oPart.Bottom - Image.Height
+            oImageBounds = New Rectangle(iLeft, iTop, Image.Width, Image.Height)
+        End If
+    End Sub
 
      Public Overrides Property Padding() As System.Windows.Forms.Padding
         Get

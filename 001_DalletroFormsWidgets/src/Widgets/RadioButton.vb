@@ -47,6 +47,16 @@ Namespace Widgets
             Return New Size(oSize.Width + 14, oSize.Height)
         End Function
 
+        ''' <summary>
+        ''' Places the 13x13 circle at the left of the padded area, centred vertically; the text
+        ''' starts 14 px in, the width GetPreferedSize adds.
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            MyBase.InternalLayout(g)
+            oCheckRect = New Rectangle(oBoundsWithoutPadding.Left, oBoundsWithoutPadding.Top + (oBoundsWithoutPadding.Height - 13) \ 2, 13, 13)
+            oTextBounds = New Rectangle(oBoundsWithoutPadding.Left + 14, oTextBounds.Top, oTextBounds.Right - oBoundsWithoutPadding.Left - 14, oTextBounds.Height)
+        End Sub
+
         ''' <summary>Radio button - custom rendering</summary>
         Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
             MyBase.OnDrawForeground(e)

@@ -121,7 +121,8 @@ Partial Public MustInherit Class WidgetBase
 	End Sub
 
 	Public Sub OnDragLeave(ByVal e As EventArgs) Implements IDropTarget.OnDragLeave
-		RaiseEvent DragLeave(Me, CType(e, DragEventArgs))
+		' A drop target's leave carries plain EventArgs: handlers then receive Nothing.
+		RaiseEvent DragLeave(Me, TryCast(e, DragEventArgs))
 	End Sub
 
 	Public Sub OnDragOver(ByVal e As DragEventArgs) Implements IDropTarget.OnDragOver
