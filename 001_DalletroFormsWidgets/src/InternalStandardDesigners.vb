@@ -273,6 +273,8 @@ Friend NotInheritable Class RibbonDesigner
         Dim ribbon As Dalletro.Forms.Widgets.Widgets.Ribbon.Ribbon = CType(oWidget, Dalletro.Forms.Widgets.Widgets.Ribbon.Ribbon)
         ' With no tab bar, the click is ignored altogether.
         If ribbon.TabBar IsNot Nothing Then
+            ' The empty strip of the tab bar right of the last tab, in ribbon coordinates.
+            Me._TabBarRectangle = New Rectangle(getTabBarRight(), ribbon.TabBar.Bounds.Top, ribbon.TabBar.Bounds.Right - getTabBarRight(), ribbon.TabBar.Bounds.Height)
             If (ribbon.TabBar.BoundsInSurface.Contains(mouseLocation)) Then
                 Dim ptScreen As Point = mouseLocation
                 ptScreen.Offset(ribbon.BoundsInSurface.Location)

@@ -39,11 +39,11 @@ Friend NotInheritable Class SuperToolTipItemConverter : Inherits ExpandableObjec
 
         ElseIf destinationType Is GetType(InstanceDescriptor) Then
             Dim tipitem As SuperToolTipItem = DirectCast(value, SuperToolTipItem)
-            ' Code serialization emits a call to this five-argument constructor; the argument
-            ' array below must follow its order: Title, Description, FooterText, Image,
-            ' ShowFooter.
-            Dim ci As ConstructorInfo = GetType(SuperToolTipItem).GetConstructor(New Type() {GetType(String), GetType(String), GetType(String), GetType(Bitmap), GetType(Boolean)})
-            Dim id As New InstanceDescriptor(ci, New [Object]() {tipitem.Title, tipitem.Description, tipitem.FooterText, tipitem.Image, tipitem.ShowFooter})
+            ' Code serialization emits a call to this four-argument constructor; the argument
+            ' array below must follow its order: Title, Description, FooterText, Image.
+            ' ShowFooter is read-only and follows from FooterText.
+            Dim ci As ConstructorInfo = GetType(SuperToolTipItem).GetConstructor(New Type() {GetType(String), GetType(String), GetType(String), GetType(Bitmap)})
+            Dim id As New InstanceDescriptor(ci, New [Object]() {tipitem.Title, tipitem.Description, tipitem.FooterText, tipitem.Image})
             Return id
 
         End If
