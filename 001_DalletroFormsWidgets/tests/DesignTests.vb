@@ -71,6 +71,7 @@ Public Class DesignTests
     Public Sub H12_SelectedWidgetGetsDottedOutline()
         Dim oHost = NewHost()
         Dim oLabel = Create(Of Label)(oHost)
+        oLabel.AutoSize = False
         oLabel.SetBounds(10, 10, 40, 20, Windows.Forms.BoundsSpecified.All)
         Dim PaintedCorner = Function() As Color
                                 Using oBitmap As New Bitmap(60, 40), g = Graphics.FromImage(oBitmap)
