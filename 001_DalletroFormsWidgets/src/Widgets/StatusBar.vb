@@ -157,6 +157,33 @@ Namespace Widgets
 		End Sub
 
 		''' <summary>
+		''' The last WidgetsInExtension widgets move to the right end, before the grip, and the
+		''' extension runs from 3 px before the first of them to the right edge. The grip is the
+		''' 16x16 bottom right corner. Both rectangles are in the coordinates of oBounds.
+		''' </summary>
+		Protected Overrides Sub InternalLayout(ByVal g As System.Drawing.Graphics)
+			MyBase.InternalLayout(g)
+			Dim iRight As Integer = Me.oMargin.Left + Me.oPadding.Left + Me.oBoundsWithoutPadding.Width
+			Me.oGripRect = Rectangle.Empty
+			If Me.bShowGrip Then
+				Me.oGripRect = New Rectangle(Me.oBounds.Right - 16, Me.oBounds.Bottom - 16, 16, 16)
+				iRight -= 16
+			End If
+			Me.oExtensionRect = Rectangle.Empty
+			Dim iCount As Integer = Math.Min(Me.iWidgetsInExtension, Me.oChildren.Count)
+			For i As Integer = Me.oChildren.Count - 1 To Me.oChildren.Count - iCount Step -1
+				Dim oWidget As WidgetBase = Me.oChildren(i)
+				iRight -= oWidget.Width
+				oWidget.SetBoundsCore(iRight, oWidget.Top, oWidget.Width, oWidget.Height, BoundsSpecified.All)
+				iRight -= Me.iItemSpacing
+			Next
+			If iCount > 0 Then
+				Dim iLeft As Integer = Me.oBounds.Left + Me.oChildren(Me.oChildren.Count - iCount).Left - 3
+				Me.oExtensionRect = New Rectangle(iLeft, Me.oBounds.Top, Me.oBounds.Right - iLeft, Me.oBounds.Height)
+			End If
+		End Sub
+
+		''' <summary>
 		''' Redefine this method to attach this widget to a valid resize message
 		''' redirector.
 		''' </summary>

@@ -40,6 +40,36 @@ Namespace Widgets.Ribbon
         ''' <remarks></remarks>
         Public Event RecentDocumentClicked(ByVal oDoc As RecentDocument)
 
+        ''' <summary>
+        ''' Creates the recent-documents list, a fixed child that reports its clicks to this menu.
+        ''' </summary>
+        Public Sub New()
+            Me.aAllChildren = New List(Of WidgetBase)
+            Me.recentDocList = New RecentDocumentsList
+            Me.oChildren.Add(Me.recentDocList)
+            AddHandler Me.recentDocList.RecentDocumentClicked, AddressOf Me.OnRecentDocumentClicked
+        End Sub
+
+        ''' <summary>
+        ''' The menu items stack on the left. The list fills the right padding column under its
+        ''' heading, and the exit button, with the option button to its left, sits in the bottom
+        ''' padding strip at the right. A 355x216 menu with 70x20 buttons puts Exit at (279, 192).
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As System.Drawing.Graphics)
+            MyBase.InternalLayout(g)
+
+            Dim iColumn As Integer = Me.oMargin.Left + Me.oPadding.Left + Me.oBoundsWithoutPadding.Width + 3
+            Me.recentDocList.SetBoundsCore(iColumn, Me.oMargin.Top + Me.oPadding.Top + 20, Math.Max(Me.oBounds.Width - Me.oMargin.Right - 3 - iColumn, 0), Math.Max(Me.oBoundsWithoutPadding.Height - 20, 0), BoundsSpecified.All)
+
+            Dim iRight As Integer = Me.oBounds.Width - Me.oMargin.Right - 6
+            For Each oButton As Button In New Button() {Me.btnExit, Me.btnOption}
+                If oButton IsNot Nothing Then
+                    oButton.SetBoundsCore(iRight - oButton.Width, Me.oBounds.Height - Me.oMargin.Bottom - oButton.Height - 4, oButton.Width, oButton.Height, BoundsSpecified.All)
+                    iRight = oButton.Bounds.Left - 6
+                End If
+            Next
+        End Sub
+
         ''' <see cref="WidgetBase.OnDrawBackground">OnDrawBackground</see>
         ''' <remarks></remarks>
         Protected Overrides Sub OnDrawBackground(ByVal e As PaintWidgetArgs)

@@ -42,6 +42,17 @@ Namespace Widgets.Ribbon
 #Region "Methods"
 
         ''' <summary>
+        ''' Creates the scroll bar, a fixed child whose value scrolls the buttons, and the default
+        ''' 70x58 button size.
+        ''' </summary>
+        Public Sub New()
+            Me.oButtonSize = New Size(70, 58)
+            Me.oVScroll = New GalleryVScrollBar
+            Me.oChildren.Add(Me.oVScroll)
+            AddHandler Me.oVScroll.ValueChanged, AddressOf Me.OnVscrollValueChanged
+        End Sub
+
+        ''' <summary>
         ''' Handle vertical scroll value change
         ''' </summary>
         ''' <remarks></remarks>

@@ -92,5 +92,21 @@ Namespace Widgets.Ribbon
                 Me.Layout()
             End Set
         End Property
+
+        ''' <summary>
+        ''' Collapsed, the bar is three stacked buttons, up, down and expand, with no thumb: a 60 px
+        ''' bar gives 20 px to each. Regular keeps the base layout and hides the expand button.
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            MyBase.InternalLayout(g)
+            Me.oThumb.Visible = (Me.oMode <> RibbonScrollBarMode.Collapsed)
+            Me.oExpandButton.Visible = (Me.oMode = RibbonScrollBarMode.Collapsed)
+            If Me.oMode = RibbonScrollBarMode.Collapsed Then
+                Dim iStep As Integer = Me.oBounds.Height \ 3
+                Me.oFirstArrow.SetBoundsCore(0, 0, Me.oBounds.Width, iStep, BoundsSpecified.All)
+                Me.oLastArrow.SetBoundsCore(0, iStep, Me.oBounds.Width, iStep, BoundsSpecified.All)
+                Me.oExpandButton.SetBoundsCore(0, iStep * 2, Me.oBounds.Width, Me.oBounds.Height - iStep * 2, BoundsSpecified.All)
+            End If
+        End Sub
     End Class
 End Namespace

@@ -102,7 +102,8 @@ Public Class RecentDocumentsList
 
     Protected Overrides Sub LayoutFixedWidgets(ByVal g As System.Drawing.Graphics)
         ' Both buttons are 8-pixel strips across the full width, one at the top and one at the
-        ' bottom.
+        ' bottom. The items scroll within the whole list, in its own coordinates.
+        Me.oScrollableAreaBounds = New Rectangle(0, 0, Me.oBounds.Width, Me.oBounds.Height)
         Me.oNextButton.SetBoundsCore(0, Me.oBounds.Height - 8, Me.oBounds.Width, 8, BoundsSpecified.All)
         Me.oPreviousButton.SetBoundsCore(0, 0, Me.oBounds.Width, 8, BoundsSpecified.All)
     End Sub

@@ -91,7 +91,13 @@ Public Class Ribbon
         End Get
         Set(ByVal value As ToolBarButton)
             If Me.oHelpButton IsNot value Then
+                If Me.oHelpButton IsNot Nothing Then
+                    RemoveHandler Me.oHelpButton.Click, AddressOf Me.OnHelpButtonClick
+                End If
                 Me.oHelpButton = value
+                If Me.oHelpButton IsNot Nothing Then
+                    AddHandler Me.oHelpButton.Click, AddressOf Me.OnHelpButtonClick
+                End If
                 Me.Layout()
             End If
         End Set
@@ -429,6 +435,67 @@ Public Class Ribbon
 
         Return True
     End Function
+
+    ''' <summary>
+    ''' Title row (0 to 25): application button, toolbar and its options button from the left,
+    ''' caption buttons from the right when a skinned form integrates the ribbon, and the caption
+    ''' text between them (the cached bounds). Tab row (25 to 48): tabs after the application
+    ''' button, help button at the right. The pages fill the rest, less the bottom strip of a
+    ''' toolbar below. A 731 px ribbon gives a 656 px tab bar and a 727x90 page switcher.
+    ''' </summary>
+    Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+        CalculateBounds()
+        Dim iLeft As Integer = 0
+        Dim iRight As Integer = Me.oBounds.Width
+        Dim iQatBelow As Integer = 0
+
+        If Me.oAppButton IsNot Nothing Then
+            Me.oAppButton.SetBoundsCore(2, 2, 43, 43, BoundsSpecified.All)
+            iLeft = Me.oAppButton.Bounds.Right
+        End If
+
+        If Me.oQat IsNot Nothing Then
+            ' The toolbar's width depends on its height, so the height is set first.
+            Dim oQatPos As Point = New Point(iLeft, 1)
+            If Me.oQat.Position = QatPosition.Below Then
+                iQatBelow = 25
+                oQatPos = New Point(2, Me.oBounds.Height - 24)
+            End If
+            Me.oQat.SetBoundsCore(oQatPos.X, oQatPos.Y, Me.oQat.Width, 22, BoundsSpecified.All)
+            Me.oQat.SetBoundsCore(oQatPos.X, oQatPos.Y, Me.oQat.GetPreferedSize(g).Width, 22, BoundsSpecified.All)
+            If Me.oQatOptionsButton IsNot Nothing Then
+                Me.oQatOptionsButton.SetBoundsCore(Me.oQat.Bounds.Right, oQatPos.Y + 1, 11, 20, BoundsSpecified.All)
+                If iQatBelow = 0 Then iLeft = Me.oQatOptionsButton.Bounds.Right
+            ElseIf iQatBelow = 0 Then
+                iLeft = Me.oQat.Bounds.Right
+            End If
+        End If
+
+        ' The caption buttons stand in for the form's own when a skinned form integrates the
+        ' ribbon; Maximize turns into Restore while the form is maximized.
+        Dim bCaption As Boolean = Me.oParentForm IsNot Nothing AndAlso Me.oParentForm.UseSkin
+        Dim i As Integer = 3
+        For Each oButton As CaptionButton In New CaptionButton() {Me.oMinimizeButton, Me.oMaximizeButton, Me.oCloseButton}
+            oButton.Visible = bCaption
+            oButton.SetBoundsCore(Me.oBounds.Width - 23 * i, 2, 21, 21, BoundsSpecified.All)
+            i -= 1
+        Next
+        If bCaption Then
+            iRight = Me.oMinimizeButton.Bounds.Left
+            Me.oMaximizeButton.ButtonType = CType(IIf(Me.oParentForm.WindowState = FormWindowState.Maximized, TitleBarButtonType.Restore, TitleBarButtonType.Maximize), TitleBarButtonType)
+        End If
+        Me.oCachedBounds = New Rectangle(iLeft, 0, Math.Max(iRight - iLeft, 0), 25)
+
+        If Me.oHelpButton IsNot Nothing Then
+            Me.oHelpButton.SetBoundsCore(Me.oBounds.Width - 24, 27, 20, 20, BoundsSpecified.All)
+        End If
+        If Me.oRibbonTabBar IsNot Nothing Then
+            Me.oRibbonTabBar.SetBoundsCore(50, 25, Math.Max(Me.oBounds.Width - 75, 0), 23, BoundsSpecified.All)
+        End If
+        If Me.oPageSwitcher IsNot Nothing Then
+            Me.oPageSwitcher.SetBoundsCore(2, 48, Math.Max(Me.oBounds.Width - 4, 0), Math.Max(Me.oBounds.Height - 50 - iQatBelow, 0), BoundsSpecified.All)
+        End If
+    End Sub
 
     Protected Overrides Sub OnDrawBackground(ByVal e As PaintWidgetArgs)
 

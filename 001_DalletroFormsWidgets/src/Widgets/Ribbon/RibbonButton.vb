@@ -122,6 +122,22 @@ Public Class RibbonButton
         End If
     End Sub
 
+    ''' <summary>
+    ''' A button with a drop-down gets its arrow: centred on the bottom line of a large button
+    ''' (image above text, where TextToRender leaves that line its trailing space), 8 px in from
+    ''' the right edge and level with the middle of a small one.
+    ''' </summary>
+    Protected Overrides Sub CalculateBounds()
+        MyBase.CalculateBounds()
+        If Me.oPopup Is Nothing Then
+            Me.oArrowLocation = Point.Empty
+        ElseIf Me.oRelation = TextImageRelation.ImageAboveText Then
+            Me.oArrowLocation = New Point(Me.oBoundsWithoutPadding.Left + Me.oBoundsWithoutPadding.Width \ 2 - 2, Me.oBoundsWithoutPadding.Bottom - 7)
+        Else
+            Me.oArrowLocation = New Point(Me.oBoundsWithoutMargins.Right - 8, Me.oBoundsWithoutPadding.Top + Me.oBoundsWithoutPadding.Height \ 2 - 1)
+        End If
+    End Sub
+
     Public Overrides ReadOnly Property CanFocus() As Boolean
         Get
             Return False

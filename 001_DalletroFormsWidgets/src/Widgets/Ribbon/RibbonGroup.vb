@@ -16,7 +16,7 @@ Namespace Widgets.Ribbon
         ''' Holds the children moved out of this group while it is collapsed, so ExitCollapsedMode
         ''' can return them.
         ''' </summary>
-        Private oCollapsedChildren As List(Of WidgetBase)
+        Private oCollapsedChildren As List(Of WidgetBase) = New List(Of WidgetBase)
         Private oPopupSurface As PopupHostSurface
         Private oPopupGroup As RibbonGroup
         ''' <summary>
@@ -212,6 +212,18 @@ Namespace Widgets.Ribbon
 
         Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
             e.Renderer.DrawRibbonGroupForeground(e.Graphics, Me)
+        End Sub
+
+        ''' <summary>
+        ''' The stacked children are laid out by the base. The dialog button keeps its size and sits
+        ''' in the bottom right corner, on the caption strip left by the 18 px bottom padding: a
+        ''' 16x16 button in a 110x82 group with no margin lands at (92, 65).
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            MyBase.InternalLayout(g)
+            If oChildren.Contains(oDialogButton) Then
+                oDialogButton.SetBoundsCore(oBounds.Width - oMargin.Right - oDialogButton.Width - 2, oBounds.Height - oMargin.Bottom - oDialogButton.Height - 1, oDialogButton.Width, oDialogButton.Height, BoundsSpecified.All)
+            End If
         End Sub
 
         ''' <summary>
