@@ -87,7 +87,8 @@ Namespace Widgets.Ribbon
 
         ''' <summary>
         ''' Called by DisplayMode only on a transition into Collapsed. The popup copy is created
-        ''' once and reused; its text and dialog button are refreshed on every collapse.
+        ''' once and reused; its text, font and dialog button are refreshed on every collapse, so
+        ''' the children measure with the group's font before the copy has a surface.
         ''' </summary>
         Public Sub EnterCollapsedMode()
             oCollapsedChildren.Clear()
@@ -100,6 +101,7 @@ Namespace Widgets.Ribbon
                 oPopupGroup.SetPopupCopyFlag(True)
             End If
             oPopupGroup.Text = Text
+            oPopupGroup.Font = Font
             oPopupGroup.Children.AddRange(oCollapsedChildren.ToArray)
             oPopupGroup.StartDialogButton = oDialogButton
         End Sub
@@ -122,11 +124,10 @@ Namespace Widgets.Ribbon
 
         ''' <summary>
         ''' Needs oPopupGroup to exist, so EnterCollapsedMode must have run first. The popup copy is
-        ''' emptied before the stored children are given back.
+        ''' emptied before the stored children, dialog button included, are given back.
         ''' </summary>
         Public Sub ExitCollapsedMode()
             oPopupGroup.Children.Clear()
-            oPopupGroup.Children.Add(Me.oPopupGroup.oDialogButton)
             oChildren.AddRange(Me.oCollapsedChildren.ToArray)
         End Sub
 

@@ -1,0 +1,200 @@
+Imports Dalletro.Forms.Widgets.Widgets.Ribbon
+
+''' <summary>
+''' The ribbon, its menus, gallery and status bar, joined as FormRibbon joins them. The widgets are
+''' built without a surface (a nested widget on a live surface needs a hidden string) and driven
+''' through their own mouse methods, in their container's coordinates.
+''' </summary>
+Public Class RibbonTests
+    ''' <summary>The font the designer gives every widget of FormRibbon.</summary>
+    Private ReadOnly oFont As New Font("Microsoft Sans Serif", 8.25F)
+
+    ''' <summary>
+    ''' A 731x140 ribbon like FormRibbon's: pages Home (two groups) and Tab2, application button
+    ''' with its menu, a two-button toolbar with its options button, tab bar and help button.
+    ''' </summary>
+    Private Function NewRibbon() As Ribbon
+        Dim oRibbon As New Ribbon() With {.Font = oFont}
+        Dim oSwitcher As New RibbonPageSwitcher()
+        Dim oHome As New RibbonGroupContainer() With {.Text = "Home"}
+        oHome.Children.AddRange(New WidgetBase() {NewGroup("Clipboard", 0, "Paste", "Cut"), NewGroup("Font", 1, "Bold", "Italic")})
+        oSwitcher.Children.AddRange(New WidgetBase() {oHome, New RibbonGroupContainer() With {.Text = "Tab2"}})
+        Dim oAppButton As New ApplicationButton() With {.ApplicationMenu = New ApplicationMenu()}
+        Dim oQat As New QAT()
+        oQat.Children.AddRange(New WidgetBase() {New ToolBarButton(), New ToolBarButton()})
+        Dim oOptions As New QATOptionsButton()
+        Dim oTabBar As New RibbonTabBar()
+        Dim oHelp As New ToolBarButton()
+        oRibbon.Children.AddRange(New WidgetBase() {oSwitcher, oAppButton, oQat, oOptions, oTabBar, oHelp})
+        oRibbon.AppButton = oAppButton
+        oRibbon.HelpButton = oHelp
+        oRibbon.PageSwitcher = oSwitcher
+        oRibbon.Qat = oQat
+        oRibbon.QatOptionButton = oOptions
+        oRibbon.TabBar = oTabBar
+        oRibbon.SetBoundsCore(0, 0, 731, 140, Windows.Forms.BoundsSpecified.All)
+        LayOut(oRibbon)
+        LayOut(oTabBar)
+        Return oRibbon
+    End Function
+
+    Private Function NewGroup(ByVal sText As String, ByVal iPriority As Integer, ByVal ParamArray sButtons As String()) As RibbonGroup
+        Dim oGroup As New RibbonGroup() With {.Text = sText, .ResizingPriority = iPriority}
+        For Each sButton As String In sButtons
+            oGroup.Children.Add(New RibbonButton() With {.Text = sButton, .TextImageRelation = Windows.Forms.TextImageRelation.ImageBeforeText})
+        Next
+        Return oGroup
+    End Function
+
+    ''' <summary>A Home page of the given width with groups of priorities 0, 1 and 2.</summary>
+    Private Function NewPage(ByVal iWidth As Integer) As RibbonGroupContainer
+        Dim oPage As New RibbonGroupContainer() With {.Font = oFont}
+        oPage.Children.AddRange(New WidgetBase() {NewGroup("Clipboard", 0, "Paste", "Cut"), NewGroup("Font", 1, "Bold", "Italic"), NewGroup("Editing", 2, "Find", "Replace")})
+        oPage.SetBoundsCore(0, 0, iWidth, 90, Windows.Forms.BoundsSpecified.All)
+        LayOut(oPage)
+        Return oPage
+    End Function
+
+    Private Function Center(ByVal oWidget As WidgetBase) As Point
+        Return New Point(oWidget.Left + oWidget.Width \ 2, oWidget.Top + oWidget.Height \ 2)
+    End Function
+
+    ''' <summary>A left click at a point of the container's coordinates, as the surface sends it.</summary>
+    Private Sub Click(ByVal oContainer As WidgetBase, ByVal oAt As Point)
+        oContainer.OnMouseDown(MouseAt(oAt.X, oAt.Y))
+        oContainer.OnMouseUp(MouseAt(oAt.X, oAt.Y))
+    End Sub
+
+    Private Function Tab(ByVal oRibbon As Ribbon, ByVal i As Integer) As Point
+        Dim oTab As WidgetBase = oRibbon.TabBar.GetTabButtons()(i)
+        Return New Point(oRibbon.TabBar.Left + oTab.Left + oTab.Width \ 2, oRibbon.TabBar.Top + oTab.Top + oTab.Height \ 2)
+    End Function
+
+    <Fact>
+    Public Sub C1_DalletroRibbonDocksTopAndFollowsHeight()
+        AnswerPromptsNo()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Using oSurface As New DalletroRibbon()
+            oSurface.Size = New Size(731, 140)
+            oSurface.MainContainer = oRibbon
+            Assert.Equal(Windows.Forms.DockStyle.Top, oSurface.Dock)
+            Assert.Equal(New Rectangle(0, 0, 731, 140), oRibbon.Bounds)
+            oRibbon.QatPosition = QatPosition.Below
+            Assert.Equal(165, oSurface.Height)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub C2_RibbonLaysOutItsParts()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Assert.Equal(New Rectangle(2, 2, 43, 43), oRibbon.AppButton.Bounds)
+        Assert.Equal(New Point(45, 1), oRibbon.Qat.Location)
+        Assert.Equal(22, oRibbon.Qat.Height)
+        Assert.True(oRibbon.Qat.Width > 0)
+        Assert.Equal(New Rectangle(oRibbon.Qat.Bounds.Right, 2, 11, 20), oRibbon.QatOptionButton.Bounds)
+        Assert.Equal(New Rectangle(50, 25, 656, 23), oRibbon.TabBar.Bounds)
+        Assert.Equal(New Rectangle(707, 27, 20, 20), oRibbon.HelpButton.Bounds)
+        Assert.Equal(New Rectangle(2, 48, 727, 90), oRibbon.PageSwitcher.Bounds)
+        ' The caption is drawn between the toolbar's options button and the right edge.
+        Assert.Equal(New Rectangle(oRibbon.QatOptionButton.Bounds.Right, 0, 731 - oRibbon.QatOptionButton.Bounds.Right, 25), oRibbon.GetCachedBounds())
+        Assert.True(oRibbon.IsPointOnChrome(New Point(10, 10)))
+        Assert.False(oRibbon.IsPointOnChrome(New Point(400, 10)))
+    End Sub
+
+    <Fact>
+    Public Sub C3_TabClickActivatesPageAndTabsFollowPages()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Dim oTab2 As RibbonGroupContainer = CType(oRibbon.PageSwitcher.Children(1), RibbonGroupContainer)
+        Click(oRibbon, Tab(oRibbon, 1))
+        Assert.Same(oTab2, oRibbon.PageSwitcher.ActivePage)
+        Assert.True(oTab2.IsActive)
+        oRibbon.PageSwitcher.Children.Add(New RibbonGroupContainer() With {.Text = "View"})
+        Assert.Equal(3, oRibbon.TabBar.GetTabButtons().Length)
+        Assert.Equal("View", oRibbon.TabBar.GetTabButtons()(2).Text)
+    End Sub
+
+    <Fact>
+    Public Sub C4_DoubleClickOnTabMinimizesAndRestores()
+        Dim oRibbon As Ribbon = NewRibbon()
+        oRibbon.OnMouseDoubleClick(MouseAt(Tab(oRibbon, 0).X, Tab(oRibbon, 0).Y))
+        Assert.Equal(RibbonDisplayMode.Minimized, oRibbon.GetDisplayMode())
+        Assert.Equal(52, oRibbon.Height)
+        Assert.False(oRibbon.PageSwitcher.Visible)
+        oRibbon.OnMouseDoubleClick(MouseAt(Tab(oRibbon, 0).X, Tab(oRibbon, 0).Y))
+        Assert.Equal(RibbonDisplayMode.Regular, oRibbon.GetDisplayMode())
+        Assert.Equal(140, oRibbon.Height)
+        Assert.True(oRibbon.PageSwitcher.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub C5_MinimizedTabClickMovesPagesIntoPopup()
+        AnswerPromptsNo()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Dim oHome As WidgetBase = oRibbon.PageSwitcher.Children(0)
+        oRibbon.SetDisplayMode(RibbonDisplayMode.Minimized)
+        ' Placing the popup needs the ribbon's surface; on a live surface the pressed tab's
+        ' repaint already needs a hidden string, so the click stops at the missing surface.
+        Assert.Throws(Of NullReferenceException)(Sub() Click(oRibbon, Tab(oRibbon, 1)))
+        Assert.Equal(0, oRibbon.PageSwitcher.Children.Count)
+        Dim oPopupSwitcher As RibbonPageSwitcher = CType(oHome.ParentContainer, RibbonPageSwitcher)
+        Assert.NotSame(oRibbon.PageSwitcher, oPopupSwitcher)
+        Assert.Equal("Tab2", oPopupSwitcher.ActivePage.Text)
+        Assert.Equal(2, oRibbon.TabBar.GetTabButtons().Length)
+        Assert.Equal(52, oRibbon.Height)
+    End Sub
+
+    <Fact>
+    Public Sub C6_NarrowPageCollapsesGroupsAndRestores()
+        Dim oPage As RibbonGroupContainer = NewPage(700)
+        Dim oGroups As RibbonGroup() = oPage.Children.Cast(Of WidgetBase).OfType(Of RibbonGroup).ToArray()
+        Assert.All(oGroups, Sub(g) Assert.Equal(RibbonGroupDisplayMode.Large, g.DisplayMode))
+        ' Room for "Clipboard" in full and two collapsed groups, at most 60 px each.
+        oPage.Width = oGroups(0).Width + 110
+        LayOut(oPage)
+        ' Priority 2 ("Editing") goes first, then priority 1 ("Font"); "Clipboard" (0) stays.
+        Assert.Equal(RibbonGroupDisplayMode.Collapsed, oGroups(2).DisplayMode)
+        Assert.Equal(RibbonGroupDisplayMode.Collapsed, oGroups(1).DisplayMode)
+        Assert.Equal(RibbonGroupDisplayMode.Large, oGroups(0).DisplayMode)
+        Assert.Equal(oGroups(1).Bounds.Right + 2, oGroups(2).Left)
+        oPage.Width = 700
+        LayOut(oPage)
+        Assert.All(oGroups, Sub(g) Assert.Equal(RibbonGroupDisplayMode.Large, g.DisplayMode))
+        Assert.Equal(2, oGroups(2).Children.Count)
+    End Sub
+
+    <Fact>
+    Public Sub C7_CollapsedGroupHandsItsChildrenToAPopupCopy()
+        AnswerPromptsNo()
+        Dim oPage As RibbonGroupContainer = NewPage(700)
+        Dim oGroup As RibbonGroup = oPage.Children.Cast(Of WidgetBase).OfType(Of RibbonGroup).ElementAt(1)
+        Dim oButton As WidgetBase = oGroup.Children(0)
+        oGroup.DisplayMode = RibbonGroupDisplayMode.Collapsed
+        Assert.Equal(0, oGroup.Children.Count)
+        Dim oCopy As RibbonGroup = CType(oButton.ParentContainer, RibbonGroup)
+        Assert.NotSame(oGroup, oCopy)
+        Assert.True(oCopy.GetPopupCopyFlag())
+        Assert.Equal("Font", oCopy.Text)
+        Assert.Equal(83, oCopy.GetPreferedSize(Nothing).Height)
+        ' Opening the copy below the group needs the group's surface bounds: a hidden string.
+        Assert.Throws(Of MissingMemberException)(Sub() oPage.OnMouseDown(MouseAt(oGroup.Left + 5, oGroup.Top + 5)))
+        oGroup.DisplayMode = RibbonGroupDisplayMode.Large
+        Assert.Same(oGroup, oButton.ParentContainer)
+        Assert.Equal(2, oGroup.Children.Count)
+    End Sub
+
+    <Fact>
+    Public Sub C8_DialogLauncherSitsInCaptionAndClicks()
+        Dim oGroup As RibbonGroup = NewGroup("Clipboard", 0, "Paste")
+        oGroup.Font = oFont
+        Dim oLauncher As New ShowDialogButton() With {.Size = New Size(16, 16)}
+        oGroup.Children.Insert(oLauncher, 0)
+        oGroup.StartDialogButton = oLauncher
+        oGroup.SetBoundsCore(0, 0, 110, 82, Windows.Forms.BoundsSpecified.All)
+        LayOut(oGroup)
+        Assert.Equal(New Rectangle(92 - oGroup.Margin.Right, 65 - oGroup.Margin.Bottom, 16, 16), oLauncher.Bounds)
+        Dim bClicked As Boolean
+        AddHandler oLauncher.Click, Sub(s, e) bClicked = True
+        Click(oGroup, Center(oLauncher))
+        Assert.True(bClicked)
+    End Sub
+End Class
