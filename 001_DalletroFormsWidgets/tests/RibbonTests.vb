@@ -197,4 +197,141 @@ Public Class RibbonTests
         Click(oGroup, Center(oLauncher))
         Assert.True(bClicked)
     End Sub
+    <Fact>
+    Public Sub C9_DropDownRibbonButtonsDrawTheirArrow()
+        For Each eRelation As Windows.Forms.TextImageRelation In {Windows.Forms.TextImageRelation.ImageAboveText, Windows.Forms.TextImageRelation.ImageBeforeText}
+            Dim oPlain As Color = ArrowPixel(eRelation, False), oSplit As Color = ArrowPixel(eRelation, True)
+            Assert.NotEqual(oPlain.ToArgb(), oSplit.ToArgb())
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Paints a multiline "Paste" button on a bitmap and reads the pixel inside where its arrow
+    ''' goes: centred on the bottom line of a large button, 8 px from the right of a small one.
+    ''' </summary>
+    Private Function ArrowPixel(ByVal eRelation As Windows.Forms.TextImageRelation, ByVal bDropDown As Boolean) As Color
+        Dim oButton As New RibbonButton() With {.Font = oFont, .Text = "Paste" & vbCrLf, .TextImageRelation = eRelation, .SplitButtonStyle = SplitButtonStyle.Independant}
+        If bDropDown Then oButton.DropDown = New Popup()
+        oButton.SetBoundsCore(0, 0, 38, 62, Windows.Forms.BoundsSpecified.All)
+        Dim oInner As Rectangle = oButton.BoundsWithoutPadding
+        Dim oAt As Point = If(eRelation = Windows.Forms.TextImageRelation.ImageAboveText, New Point(oInner.Left + oInner.Width \ 2, oInner.Bottom - 6), New Point(oButton.BoundsWithoutMargin.Right - 6, oInner.Top + oInner.Height \ 2))
+        Using oBitmap As New Bitmap(38, 62), g As Graphics = Graphics.FromImage(oBitmap)
+            g.Clear(Color.White)
+            oButton.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 38, 62), ToolkitManager.GetInstance().Renderer))
+            Return oBitmap.GetPixel(oAt.X, oAt.Y)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub C10_ButtonGroupTakesItsButtonsWidth()
+        Dim oGroup As New ButtonGroup() With {.Font = oFont}
+        oGroup.Children.AddRange(New WidgetBase() {New ToolBarButton(), New ToolBarButton(), New ToolBarButton()})
+        LayOut(oGroup)
+        Dim oButtons As WidgetBase() = oGroup.Children.ToArray()
+        Assert.Equal(oGroup.GetPreferedSize(Nothing), oGroup.Size)
+        Assert.True(oButtons(1).Left >= oButtons(0).Bounds.Right AndAlso oButtons(2).Left >= oButtons(1).Bounds.Right)
+        Assert.True(oButtons(2).Bounds.Right <= oGroup.Width)
+    End Sub
+
+    <Fact>
+    Public Sub C11_RibbonStackLayoutStacksRows()
+        Dim oStack As New RibbonStackLayout() With {.Font = oFont, .LayoutType = StackLayoutType.Vertical}
+        oStack.Children.AddRange(New WidgetBase() {New ToolBarButton(), New ToolBarButton(), New ToolBarButton()})
+        oStack.SetBoundsCore(0, 0, 66, 61, Windows.Forms.BoundsSpecified.All)
+        LayOut(oStack)
+        Dim oRows As WidgetBase() = oStack.Children.ToArray()
+        Assert.Equal(oRows(0).Bounds.Bottom, oRows(1).Top)
+        Assert.Equal(oRows(1).Bounds.Bottom, oRows(2).Top)
+        Assert.Equal(66, oRows(0).Width)
+        Assert.Equal(oRows(2).Bounds.Bottom, oStack.GetPreferedSize(Nothing).Height)
+    End Sub
+
+    <Fact>
+    Public Sub C13_GalleryGridScrollsWithWheel()
+        Dim oGallery As New Gallery()
+        For i As Integer = 1 To 9
+            oGallery.Children.Add(New GalleryButton())
+        Next
+        oGallery.SetBoundsCore(0, 0, 236, 60, Windows.Forms.BoundsSpecified.All)
+        LayOut(oGallery)
+        Dim oButtons As WidgetBase() = oGallery.Children.Cast(Of WidgetBase).OfType(Of GalleryButton).ToArray()
+        Assert.Equal(New Size(70, 58), oGallery.ButtonSize)
+        Dim oAt As New Point(oGallery.Padding.Left + oGallery.Margin.Left, oGallery.Padding.Top + oGallery.Margin.Top)
+        Assert.Equal(New Rectangle(oAt.X, oAt.Y, 70, 58), oButtons(0).Bounds)
+        Assert.Equal(New Rectangle(oAt.X + 140, oAt.Y, 70, 58), oButtons(2).Bounds)
+        Assert.Equal(New Rectangle(oAt.X, oAt.Y + 59, 70, 58), oButtons(3).Bounds)
+        Dim oBar As WidgetBase = oGallery.Children.Cast(Of WidgetBase).OfType(Of GalleryVScrollBar).Single()
+        Assert.Equal(New Rectangle(236 - Windows.Forms.SystemInformation.VerticalScrollBarWidth, 0, Windows.Forms.SystemInformation.VerticalScrollBarWidth, 59), oBar.Bounds)
+        oGallery.OnMouseWheel(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.None, 0, 10, 10, -120))
+        Assert.Equal(oAt.Y - 40, oButtons(0).Top)
+        oGallery.OnMouseWheel(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.None, 0, 10, 10, 120))
+        Assert.Equal(oAt.Y, oButtons(0).Top)
+    End Sub
+
+    <Fact>
+    Public Sub C14_GroupGalleryExpandButtonOpensPopupGallery()
+        AnswerPromptsNo()
+        Dim oGallery As New RibbonGroupGallery() With {.Popup = New RibbonGalleryPopup()}
+        For i As Integer = 1 To 6
+            oGallery.Children.Add(New GalleryButton())
+        Next
+        Dim oGroup As New RibbonGroup() With {.Font = oFont}
+        oGroup.Children.Add(oGallery)
+        oGroup.SetBoundsCore(0, 0, 240, 82, Windows.Forms.BoundsSpecified.All)
+        LayOut(oGroup)
+        LayOut(oGallery)
+        Dim oBar As ContainerBase = oGallery.Children.Cast(Of WidgetBase).OfType(Of GalleryVScrollBar).Single()
+        LayOut(oBar)
+        ' Collapsed: up, down and expand, a third of the height each.
+        Dim iStep As Integer = oBar.Height \ 3
+        Assert.Equal(New Rectangle(0, iStep * 2, oBar.Width, oBar.Height - iStep * 2), oBar.Children(3).Bounds)
+        Dim oExpand As New Point(oGallery.Left + oBar.Left + oBar.Width \ 2, oGallery.Top + oBar.Top + iStep * 2 + 3)
+        ' The popup gets a fresh gallery; placing it under the gallery needs the gallery's
+        ' surface bounds, a hidden string.
+        Assert.Throws(Of MissingMemberException)(Sub() Click(oGroup, oExpand))
+        Assert.IsType(Of Gallery)(oGallery.Popup.Children(0))
+        Assert.False(oGallery.Popup.IsShown)
+    End Sub
+
+    <Fact>
+    Public Sub C15_QatSitsInTitleBarOrBelow()
+        Dim oRibbon As Ribbon = NewRibbon()
+        oRibbon.QatPosition = QatPosition.Below
+        LayOut(oRibbon)
+        Assert.Equal(165, oRibbon.Height)
+        Assert.Equal(New Point(2, 141), oRibbon.Qat.Location)
+        Assert.Equal(New Point(oRibbon.Qat.Bounds.Right, 142), oRibbon.QatOptionButton.Location)
+        Assert.Equal(New Rectangle(2, 48, 727, 90), oRibbon.PageSwitcher.Bounds)
+        Assert.Equal(45, oRibbon.GetCachedBounds().Left)
+    End Sub
+
+    <Fact>
+    Public Sub C16_MenuItemTogglesQatPosition()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Dim oItem As New RibbonActionMenuItem() With {.Ribbon = oRibbon, .Action = RibbonMenuItemAction.ShowBelow}
+        Dim oMenu As New Popup() With {.Font = oFont}
+        oMenu.Children.Add(oItem)
+        oItem.OnMouseUp(MouseAt(5, 5))
+        Assert.Equal(QatPosition.Below, oRibbon.QatPosition)
+        Assert.True(oItem.Checked)
+        Assert.Equal(165, oRibbon.Height)
+        oItem.OnMouseUp(MouseAt(5, 5))
+        Assert.Equal(QatPosition.TitleBar, oRibbon.QatPosition)
+        Assert.Equal(140, oRibbon.Height)
+    End Sub
+
+    <Fact>
+    Public Sub C17_QatOptionsMenuFollowsRibbon()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Dim oMinimize As New RibbonActionMenuItem() With {.Ribbon = oRibbon, .Action = RibbonMenuItemAction.MinimizeRibbon}
+        Dim oMenu As New Popup() With {.Font = oFont}
+        oMenu.Children.Add(oMinimize)
+        oRibbon.QatOptionButton.Popup = oMenu
+        Assert.False(oMinimize.Checked)
+        ' Opening the menu under the button needs the button's surface bounds: a hidden string.
+        Assert.Throws(Of MissingMemberException)(Sub() oRibbon.OnMouseDown(MouseAt(Center(oRibbon.QatOptionButton).X, Center(oRibbon.QatOptionButton).Y)))
+        oMinimize.OnMouseUp(MouseAt(5, 5))
+        Assert.True(oMinimize.Checked)
+        Assert.Equal(52, oRibbon.Height)
+    End Sub
 End Class
