@@ -334,4 +334,219 @@ Public Class RibbonTests
         Assert.True(oMinimize.Checked)
         Assert.Equal(52, oRibbon.Height)
     End Sub
+    ''' <summary>FormRibbon's application menu: four items, Options and Exit, 355x216.</summary>
+    Private Function NewMenu() As ApplicationMenu
+        Dim oMenu As New ApplicationMenu() With {.Font = oFont, .LayoutType = StackLayoutType.Vertical}
+        Dim oOptions As New Button() With {.Text = "Options", .Size = New Size(70, 20)}
+        Dim oExit As New Button() With {.Text = "Exit", .Size = New Size(70, 20)}
+        oMenu.Children.AddRange(New WidgetBase() {oOptions, oExit, New ApplicationMenuItem() With {.Text = " New"}, New ApplicationMenuItem() With {.Text = " Open"}})
+        oMenu.OptionButton = oOptions
+        oMenu.ExitButton = oExit
+        ' WidgetBase's constructor does not apply DefaultPadding (reported), so the recent-documents
+        ' column is set here as the menu's default asks.
+        oMenu.Padding = oMenu.DefaultPadding
+        oMenu.SetBoundsCore(1, 1, 355, 216, Windows.Forms.BoundsSpecified.All)
+        Return oMenu
+    End Function
+
+    Private Function RecentList(ByVal oMenu As ApplicationMenu) As RecentDocumentsList
+        Return oMenu.Children.Cast(Of WidgetBase).OfType(Of RecentDocumentsList).Single()
+    End Function
+
+    <Fact>
+    Public Sub C18_ApplicationMenuPlacesItemsListAndButtons()
+        Dim oMenu As ApplicationMenu = NewMenu()
+        LayOut(oMenu)
+        Dim oRight As Integer = 355 - oMenu.Margin.Right - 6, oBottom As Integer = 216 - oMenu.Margin.Bottom - 4
+        Assert.Equal(New Rectangle(oRight - 70, oBottom - 20, 70, 20), oMenu.ExitButton.Bounds)
+        Assert.Equal(New Rectangle(oRight - 146, oBottom - 20, 70, 20), oMenu.OptionButton.Bounds)
+        Dim oList As RecentDocumentsList = RecentList(oMenu)
+        Assert.Equal(oMenu.BoundsWithoutPadding.Right - oMenu.Left + 3, oList.Left)
+        Assert.Equal(oMenu.Margin.Top + 19 + 20, oList.Top)
+        Dim oItems As WidgetBase() = oMenu.Children.Cast(Of WidgetBase).OfType(Of ApplicationMenuItem).ToArray()
+        Assert.Equal(38, oItems(0).Height)
+        Assert.Equal(oItems(0).Bounds.Bottom, oItems(1).Top)
+        Assert.True(oItems(0).Bounds.Right <= oList.Left)
+        ' Pressing the application button opens the menu at the button's surface bounds, which
+        ' need a hidden string.
+        Dim oRibbon As Ribbon = NewRibbon()
+        oRibbon.AppButton.ApplicationMenu = oMenu
+        Assert.Throws(Of MissingMemberException)(Sub() oRibbon.OnMouseDown(MouseAt(20, 20)))
+        Assert.False(oMenu.IsShown)
+    End Sub
+
+    <Fact>
+    Public Sub C19_ApplicationMenuItemOpensSubmenuPanel()
+        AnswerPromptsNo()
+        Dim oMenu As ApplicationMenu = NewMenu()
+        Dim oSave As New ApplicationMenuItem() With {.Text = " Save", .DropDown = New Popup() With {.Font = oFont}}
+        oSave.DropDown.Children.Add(New MenuItem() With {.Text = "Save as"})
+        oMenu.Children.Add(oSave)
+        LayOut(oMenu)
+        Assert.Equal(38, oSave.Height)
+        Using oSurface As New PopupHostSurface(oMenu)
+            ' The panel opens; the item's own pressed-state repaint then needs a hidden string.
+            Assert.Throws(Of MissingMemberException)(Sub() oSave.OnMouseUp(MouseAt(5, oSave.Top + 5)))
+            Dim oPanel As Popup = oSave.DropDown
+            Try
+                Assert.True(oPanel.IsShown)
+                ' The panel covers the recent-documents column: 250 px wide.
+                Assert.Equal(250, oPanel.GetPopupHost().Width)
+            Finally
+                oSave.DropDown = Nothing
+                oPanel.HidePopup()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub C20_RecentDocumentClickIsReported()
+        Dim oMenu As ApplicationMenu = NewMenu()
+        ' As FormRibbon_Load does.
+        oMenu.RecentDocuments.Add(New RecentDocument("c:\template.ext"))
+        oMenu.RecentDocuments.Add(New RecentDocument("c:\my document1.ext"))
+        oMenu.RecentDocuments.Add(New RecentDocument("c:\my document2.ext"))
+        LayOut(oMenu)
+        Dim oList As RecentDocumentsList = RecentList(oMenu)
+        LayOut(oList)
+        Dim oItems As WidgetBase() = oList.Children.Cast(Of WidgetBase).OfType(Of RecentDocItem).ToArray()
+        Assert.Equal(3, oItems.Length)
+        Assert.Equal("c:\my document1.ext", oItems(1).Text)
+        Dim oClicked As RecentDocument = Nothing
+        AddHandler oMenu.RecentDocumentClicked, Sub(d) oClicked = d
+        Click(oMenu, New Point(oMenu.Left + oList.Left + 20, oMenu.Top + oList.Top + oItems(1).Top + 9))
+        Assert.Same(oMenu.RecentDocuments(1), oClicked)
+    End Sub
+
+    <Fact>
+    Public Sub C21_HelpButtonRaisesHelpButtonClicked()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Dim iRaised As Integer
+        AddHandler oRibbon.HelpButtonClicked, Sub() iRaised += 1
+        Click(oRibbon, Center(oRibbon.HelpButton))
+        Assert.Equal(1, iRaised)
+        ' A replaced help button no longer reports to the ribbon.
+        Dim oOld As WidgetBase = oRibbon.HelpButton
+        oRibbon.HelpButton = New ToolBarButton()
+        oOld.PerformClick()
+        Assert.Equal(1, iRaised)
+    End Sub
+
+    <Fact>
+    Public Sub C22_SkinnedFormShowsRibbonCaptionButtons()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Assert.Equal(731, oRibbon.GetCachedBounds().Right)
+        Using oForm As New Dalletro.Forms.DalletroForm.DalletroForm()
+            oForm.IntegrateRibbon = oRibbon
+            LayOut(oRibbon)
+            Dim oButtons As WidgetBase() = oRibbon.Children.Cast(Of WidgetBase).OfType(Of CaptionButton).ToArray()
+            Assert.Equal(oForm.UseSkin, oButtons(0).Visible)
+            Assert.Equal(New Rectangle(731 - 69, 2, 21, 21), oButtons(0).Bounds)
+            Assert.Equal(New Rectangle(731 - 23, 2, 21, 21), oButtons(2).Bounds)
+            Assert.Equal(731 - 69, oRibbon.GetCachedBounds().Right)
+            oForm.WindowState = Windows.Forms.FormWindowState.Maximized
+            LayOut(oRibbon)
+            Assert.Equal(Dalletro.Forms.DalletroForm.TitleBarButtonType.Restore, CType(oButtons(1), CaptionButton).ButtonType)
+        End Using
+    End Sub
+
+    ''' <summary>A status bar like FormRibbon's: three widgets, the last two in the extension.</summary>
+    Private Function NewStatusBar() As StatusBar
+        Dim oBar As New StatusBar() With {.Font = oFont, .WidgetsInExtension = 2}
+        oBar.Children.AddRange(New WidgetBase() {New ToolBarButton(), New ToolBarButton(), New ToolBarButton()})
+        oBar.SetBoundsCore(0, 0, 731, 22, Windows.Forms.BoundsSpecified.All)
+        LayOut(oBar)
+        Return oBar
+    End Function
+
+    <Fact>
+    Public Sub C23_StatusBarExtensionAndGrip()
+        AnswerPromptsNo()
+        Dim oBar As StatusBar = NewStatusBar()
+        Dim oWidgets As WidgetBase() = oBar.Children.ToArray()
+        Assert.Equal(0, oWidgets(0).Left)
+        Assert.Equal(731 - 16, oWidgets(2).Bounds.Right)
+        Assert.Equal(oWidgets(1).Bounds.Right, oWidgets(2).Left)
+        Assert.Equal(New Rectangle(oWidgets(1).Left - 3, 0, 731 - oWidgets(1).Left + 3, 22), oBar.ExtensionRect)
+        Using oSurface As New DalletroStatusBar()
+            oSurface.MainContainer = oBar
+            ' The surface hands the grip corner to the form beneath, which resizes the window.
+            Assert.Contains(oBar, oSurface.GetNcMessageRedirections())
+            Assert.True(oBar.Redirect(New Point(725, 16)))
+            Assert.False(oBar.Redirect(New Point(700, 16)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StatusBarWithoutGripOrExtension()
+        Dim oBar As StatusBar = NewStatusBar()
+        oBar.ShowGrip = False
+        LayOut(oBar)
+        Assert.Equal(731, oBar.Children(2).Bounds.Right)
+        Assert.False(oBar.Redirect(New Point(725, 16)))
+        oBar.WidgetsInExtension = 0
+        LayOut(oBar)
+        Assert.Equal(Rectangle.Empty, oBar.ExtensionRect)
+        Assert.Equal(oBar.Children(1).Bounds.Right, oBar.Children(2).Left)
+    End Sub
+
+    <Fact>
+    Public Sub C24_StatusBarButtonGroupLaysOutItsButtons()
+        Dim oGroup As New StatusBarButtonGroup()
+        Dim oFirst As New StatusBarButton(), oSecond As New StatusBarButton()
+        oGroup.Children.AddRange(New WidgetBase() {oFirst, oSecond})
+        LayOut(oGroup)
+        Assert.Equal(New Windows.Forms.Padding(2, 4, 2, 2), oGroup.DefaultMargin)
+        Assert.Equal(14, oFirst.Width)
+        Assert.Equal(14, oSecond.Width)
+        Assert.Equal(oFirst.Bounds.Right, oSecond.Left)
+        Assert.Equal(oGroup.GetPreferedSize(Nothing).Width, oGroup.Width)
+    End Sub
+
+    <Fact>
+    Public Sub MinimizeRestoreAndQatPositionHeights()
+        Dim oRibbon As Ribbon = NewRibbon()
+        Dim iChanged As Integer
+        AddHandler oRibbon.HeightChanged, Sub() iChanged += 1
+        oRibbon.SetDisplayMode(RibbonDisplayMode.Regular)
+        Assert.Equal(0, iChanged)
+        oRibbon.SetDisplayMode(RibbonDisplayMode.Minimized)
+        Assert.Equal(52, oRibbon.Height)
+        oRibbon.QatPosition = QatPosition.Below
+        Assert.Equal(77, oRibbon.Height)
+        oRibbon.SetDisplayMode(RibbonDisplayMode.Regular)
+        Assert.Equal(165, oRibbon.Height)
+        oRibbon.QatPosition = QatPosition.Below
+        oRibbon.QatPosition = QatPosition.TitleBar
+        Assert.Equal(140, oRibbon.Height)
+        Assert.Equal(4, iChanged)
+        LayOut(oRibbon)
+        Assert.Equal(90, oRibbon.PageSwitcher.Height)
+    End Sub
+
+    <Fact>
+    Public Sub RecentDocumentListFollowsItsCollection()
+        Dim oMenu As ApplicationMenu = NewMenu()
+        Dim oClicked As RecentDocument = Nothing
+        AddHandler oMenu.RecentDocumentClicked, Sub(d) oClicked = d
+        For i As Integer = 1 To 12
+            oMenu.RecentDocuments.Add(New RecentDocument("c:\doc" & i & ".ext"))
+        Next
+        oMenu.RecentDocuments.RemoveAt(0)
+        LayOut(oMenu)
+        Dim oList As RecentDocumentsList = RecentList(oMenu)
+        LayOut(oList)
+        Dim oItems As WidgetBase() = oList.Children.Cast(Of WidgetBase).OfType(Of RecentDocItem).ToArray()
+        Assert.Equal(11, oItems.Length)
+        Assert.Equal("c:\doc2.ext", oItems(0).Text)
+        ' Eleven 18 px items overflow the 149 px list, so the down arrow shows and the up one not.
+        Dim oArrows As WidgetBase() = oList.Children.Cast(Of WidgetBase).Where(Function(w) Not TypeOf w Is RecentDocItem).ToArray()
+        Assert.False(oArrows(0).Visible)
+        Assert.True(oArrows(1).Visible)
+        ' A click between the list and the menu items reports nothing.
+        Click(oMenu, New Point(oMenu.Left + oList.Left - 2, oMenu.Top + oList.Top + 5))
+        Assert.Null(oClicked)
+        Click(oMenu, New Point(oMenu.Left + oList.Left + 20, oMenu.Top + oList.Top + oItems(0).Top + 9))
+        Assert.Equal("c:\doc2.ext", oClicked.FileName)
+    End Sub
 End Class
