@@ -16,7 +16,7 @@ Namespace Widgets.Ribbon
         ''' Holds the children moved out of this group while it is collapsed, so ExitCollapsedMode
         ''' can return them.
         ''' </summary>
-        Private oCollapsedChildren As List(Of WidgetBase)
+        Private oCollapsedChildren As List(Of WidgetBase) = New List(Of WidgetBase)
         Private oPopupSurface As PopupHostSurface
         Private oPopupGroup As RibbonGroup
         ''' <summary>
@@ -87,7 +87,8 @@ Namespace Widgets.Ribbon
 
         ''' <summary>
         ''' Called by DisplayMode only on a transition into Collapsed. The popup copy is created
-        ''' once and reused; its text and dialog button are refreshed on every collapse.
+        ''' once and reused; its text, font and dialog button are refreshed on every collapse, so
+        ''' the children measure with the group's font before the copy has a surface.
         ''' </summary>
         Public Sub EnterCollapsedMode()
             oCollapsedChildren.Clear()
@@ -100,6 +101,7 @@ Namespace Widgets.Ribbon
                 oPopupGroup.SetPopupCopyFlag(True)
             End If
             oPopupGroup.Text = Text
+            oPopupGroup.Font = Font
             oPopupGroup.Children.AddRange(oCollapsedChildren.ToArray)
             oPopupGroup.StartDialogButton = oDialogButton
         End Sub
@@ -122,11 +124,10 @@ Namespace Widgets.Ribbon
 
         ''' <summary>
         ''' Needs oPopupGroup to exist, so EnterCollapsedMode must have run first. The popup copy is
-        ''' emptied before the stored children are given back.
+        ''' emptied before the stored children, dialog button included, are given back.
         ''' </summary>
         Public Sub ExitCollapsedMode()
             oPopupGroup.Children.Clear()
-            oPopupGroup.Children.Add(Me.oPopupGroup.oDialogButton)
             oChildren.AddRange(Me.oCollapsedChildren.ToArray)
         End Sub
 
@@ -212,6 +213,18 @@ Namespace Widgets.Ribbon
 
         Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
             e.Renderer.DrawRibbonGroupForeground(e.Graphics, Me)
+        End Sub
+
+        ''' <summary>
+        ''' The stacked children are laid out by the base. The dialog button keeps its size and sits
+        ''' in the bottom right corner, on the caption strip left by the 18 px bottom padding: a
+        ''' 16x16 button in a 110x82 group with no margin lands at (92, 65).
+        ''' </summary>
+        Protected Overrides Sub InternalLayout(ByVal g As Graphics)
+            MyBase.InternalLayout(g)
+            If oChildren.Contains(oDialogButton) Then
+                oDialogButton.SetBoundsCore(oBounds.Width - oMargin.Right - oDialogButton.Width - 2, oBounds.Height - oMargin.Bottom - oDialogButton.Height - 1, oDialogButton.Width, oDialogButton.Height, BoundsSpecified.All)
+            End If
         End Sub
 
         ''' <summary>
