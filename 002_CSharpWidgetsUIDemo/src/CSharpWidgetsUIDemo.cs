@@ -2,7 +2,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Resources;
-using SharpWidgetsUI.FormWidgets;
 using System.Reflection;
 
 namespace CSharpWidgetsUIDemo

@@ -2,6 +2,7 @@ using Dalletro.Forms.Widgets;
 using Dalletro.Forms.Widgets.Widgets;
 using System.Windows.Forms;
 using System.Drawing;
+using Button = Dalletro.Forms.Widgets.Widgets.Button;
 namespace CSharpWidgetsUIDemo
 {
 	public partial class FormMain :

@@ -218,7 +218,7 @@ namespace CSharpWidgetsUIDemo
             // applicationMenuItem1
             // 
             this.applicationMenuItem1.Description = null;
-            this.applicationMenuItem1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.applicationMenuItem1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.applicationMenuItem1.ForeColor = System.Drawing.Color.Empty;
             this.applicationMenuItem1.Image = ((System.Drawing.Bitmap)(resources.GetObject("applicationMenuItem1.Image")));
             this.applicationMenuItem1.Size = new System.Drawing.Size(93, 38);
@@ -228,7 +228,7 @@ namespace CSharpWidgetsUIDemo
             // applicationMenuItem2
             // 
             this.applicationMenuItem2.Description = null;
-            this.applicationMenuItem2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.applicationMenuItem2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.applicationMenuItem2.ForeColor = System.Drawing.Color.Empty;
             this.applicationMenuItem2.Image = ((System.Drawing.Bitmap)(resources.GetObject("applicationMenuItem2.Image")));
             this.applicationMenuItem2.Size = new System.Drawing.Size(93, 38);
@@ -238,19 +238,19 @@ namespace CSharpWidgetsUIDemo
             // applicationMenuItem3
             // 
             this.applicationMenuItem3.Description = null;
-            this.applicationMenuItem3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.applicationMenuItem3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.applicationMenuItem3.DropDown = this.popup8;
             this.applicationMenuItem3.ForeColor = System.Drawing.Color.Empty;
             this.applicationMenuItem3.Image = ((System.Drawing.Bitmap)(resources.GetObject("applicationMenuItem3.Image")));
             this.applicationMenuItem3.Size = new System.Drawing.Size(93, 38);
-            this.applicationMenuItem3.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Split;
+            this.applicationMenuItem3.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Independant;
             this.applicationMenuItem3.TabIndex = 2;
             this.applicationMenuItem3.Text = " Save";
             // 
             // applicationMenuItem4
             // 
             this.applicationMenuItem4.Description = null;
-            this.applicationMenuItem4.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.applicationMenuItem4.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.applicationMenuItem4.ForeColor = System.Drawing.Color.Empty;
             this.applicationMenuItem4.Image = ((System.Drawing.Bitmap)(resources.GetObject("applicationMenuItem4.Image")));
             this.applicationMenuItem4.Size = new System.Drawing.Size(93, 38);
@@ -289,7 +289,7 @@ namespace CSharpWidgetsUIDemo
             this.showDialogButton1,
             this.ribbonButton1,
             this.ribbonStackLayout1});
-            this.ribbonGroup1.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Auto;
+            this.ribbonGroup1.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Large;
             this.ribbonGroup1.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.ribbonGroup1.ForeColor = System.Drawing.Color.Empty;
             this.ribbonGroup1.ItemSpacing = 2;
@@ -301,7 +301,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // showDialogButton1
             // 
-            this.showDialogButton1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.showDialogButton1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.showDialogButton1.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.showDialogButton1.ForeColor = System.Drawing.Color.Empty;
             this.showDialogButton1.Size = new System.Drawing.Size(16, 16);
@@ -314,7 +314,7 @@ namespace CSharpWidgetsUIDemo
             this.ribbonButton1.Image = ((System.Drawing.Bitmap)(resources.GetObject("ribbonButton1.Image")));
             this.ribbonButton1.QuickAccessKey = "V";
             this.ribbonButton1.Size = new System.Drawing.Size(38, 62);
-            this.ribbonButton1.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Split;
+            this.ribbonButton1.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Independant;
             this.ribbonButton1.TabIndex = 0;
             this.ribbonButton1.Text = "Paste\r\n";
             this.ribbonButton1.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText;
@@ -334,7 +334,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem5
             // 
             this.menuItem5.Description = null;
-            this.menuItem5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem5.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.menuItem5.ForeColor = System.Drawing.Color.Empty;
             this.menuItem5.Size = new System.Drawing.Size(128, 22);
@@ -390,7 +390,7 @@ namespace CSharpWidgetsUIDemo
             this.ribbonGroup2.Children.AddRange(new Dalletro.Forms.Widgets.Widgets.WidgetBase[] {
             this.showDialogButton2,
             this.ribbonStackLayout2});
-            this.ribbonGroup2.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Auto;
+            this.ribbonGroup2.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Large;
             this.ribbonGroup2.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.ribbonGroup2.ForeColor = System.Drawing.Color.Empty;
             this.ribbonGroup2.ItemSpacing = 2;
@@ -402,7 +402,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // showDialogButton2
             // 
-            this.showDialogButton2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.showDialogButton2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.showDialogButton2.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.showDialogButton2.ForeColor = System.Drawing.Color.Empty;
             this.showDialogButton2.Size = new System.Drawing.Size(16, 16);
@@ -437,7 +437,7 @@ namespace CSharpWidgetsUIDemo
             // ribbonComboBox_Fonts
             // 
             this.ribbonComboBox_Fonts.DataSource = null;
-            this.ribbonComboBox_Fonts.DrawMode = Dalletro.Forms.Widgets.Widgets.ListBoxDrawMode.OwnerDrawFixed;
+            this.ribbonComboBox_Fonts.DrawMode = Dalletro.Forms.Widgets.Widgets.ListBoxDrawMode.OwnerDraw;
             this.ribbonComboBox_Fonts.DropDownSize = new System.Drawing.Size(120, 200);
             this.ribbonComboBox_Fonts.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
             this.ribbonComboBox_Fonts.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
@@ -502,7 +502,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton7
             // 
-            this.toolBarButton7.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton7.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton7.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton7.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton7.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton7.Image")));
@@ -512,7 +512,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton8
             // 
-            this.toolBarButton8.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton8.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton8.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton8.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton8.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton8.Image")));
@@ -522,7 +522,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton10
             // 
-            this.toolBarButton10.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton10.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton10.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton10.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton10.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton10.Image")));
@@ -542,13 +542,13 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton9
             // 
-            this.toolBarButton9.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton9.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton9.DropDown = this.popup5;
             this.toolBarButton9.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton9.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton9.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton9.Image")));
             this.toolBarButton9.Size = new System.Drawing.Size(31, 20);
-            this.toolBarButton9.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Split;
+            this.toolBarButton9.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Independant;
             this.toolBarButton9.TabIndex = 0;
             this.toolBarButton9.Text = "toolBarButton9";
             // 
@@ -574,7 +574,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem9
             // 
             this.menuItem9.Description = null;
-            this.menuItem9.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem9.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem9.ForeColor = System.Drawing.Color.Empty;
             this.menuItem9.Size = new System.Drawing.Size(151, 22);
             this.menuItem9.TabIndex = 1;
@@ -593,7 +593,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton5
             // 
-            this.toolBarButton5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton5.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton5.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton5.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton5.Image")));
@@ -603,7 +603,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton6
             // 
-            this.toolBarButton6.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton6.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton6.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton6.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton6.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton6.Image")));
@@ -616,7 +616,7 @@ namespace CSharpWidgetsUIDemo
             this.ribbonGroup5.Children.AddRange(new Dalletro.Forms.Widgets.Widgets.WidgetBase[] {
             this.showDialogButton5,
             this.ribbonStackLayout9});
-            this.ribbonGroup5.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Auto;
+            this.ribbonGroup5.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Large;
             this.ribbonGroup5.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.ribbonGroup5.ForeColor = System.Drawing.Color.Empty;
             this.ribbonGroup5.ItemSpacing = 2;
@@ -628,7 +628,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // showDialogButton5
             // 
-            this.showDialogButton5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.showDialogButton5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.showDialogButton5.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.showDialogButton5.ForeColor = System.Drawing.Color.Empty;
             this.showDialogButton5.Size = new System.Drawing.Size(16, 16);
@@ -687,7 +687,7 @@ namespace CSharpWidgetsUIDemo
             this.ribbonGroup3.Children.AddRange(new Dalletro.Forms.Widgets.Widgets.WidgetBase[] {
             this.showDialogButton3,
             this.ribbonStackLayout6});
-            this.ribbonGroup3.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Auto;
+            this.ribbonGroup3.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Large;
             this.ribbonGroup3.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.ribbonGroup3.ForeColor = System.Drawing.Color.Empty;
             this.ribbonGroup3.ItemSpacing = 2;
@@ -699,7 +699,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // showDialogButton3
             // 
-            this.showDialogButton3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.showDialogButton3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.showDialogButton3.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.showDialogButton3.ForeColor = System.Drawing.Color.Empty;
             this.showDialogButton3.Size = new System.Drawing.Size(16, 16);
@@ -745,7 +745,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton11
             // 
-            this.toolBarButton11.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton11.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton11.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton11.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton11.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton11.Image")));
@@ -756,7 +756,7 @@ namespace CSharpWidgetsUIDemo
             // toolBarButton14
             // 
             this.toolBarButton14.Checked = true;
-            this.toolBarButton14.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton14.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton14.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton14.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton14.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton14.Image")));
@@ -766,7 +766,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton15
             // 
-            this.toolBarButton15.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton15.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton15.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton15.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton15.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton15.Image")));
@@ -776,7 +776,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton16
             // 
-            this.toolBarButton16.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton16.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton16.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton16.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton16.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton16.Image")));
@@ -810,7 +810,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton12
             // 
-            this.toolBarButton12.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton12.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton12.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton12.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton12.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton12.Image")));
@@ -820,7 +820,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton13
             // 
-            this.toolBarButton13.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton13.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton13.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton13.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton13.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton13.Image")));
@@ -840,13 +840,13 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton17
             // 
-            this.toolBarButton17.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton17.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton17.DropDown = this.popup4;
             this.toolBarButton17.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton17.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton17.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton17.Image")));
             this.toolBarButton17.Size = new System.Drawing.Size(31, 20);
-            this.toolBarButton17.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Split;
+            this.toolBarButton17.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Independant;
             this.toolBarButton17.TabIndex = 0;
             this.toolBarButton17.Text = "toolBarButton17";
             // 
@@ -865,7 +865,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem7
             // 
             this.menuItem7.Description = null;
-            this.menuItem7.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem7.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem7.ForeColor = System.Drawing.Color.Empty;
             this.menuItem7.Size = new System.Drawing.Size(80, 22);
             this.menuItem7.TabIndex = 0;
@@ -874,7 +874,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem8
             // 
             this.menuItem8.Description = null;
-            this.menuItem8.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem8.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem8.ForeColor = System.Drawing.Color.Empty;
             this.menuItem8.Size = new System.Drawing.Size(80, 22);
             this.menuItem8.TabIndex = 1;
@@ -885,7 +885,7 @@ namespace CSharpWidgetsUIDemo
             this.ribbonGroup4.Children.AddRange(new Dalletro.Forms.Widgets.Widgets.WidgetBase[] {
             this.showDialogButton4,
             this.ribbonGroupGallery1});
-            this.ribbonGroup4.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Auto;
+            this.ribbonGroup4.DisplayMode = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonGroupDisplayMode.Large;
             this.ribbonGroup4.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.ribbonGroup4.ForeColor = System.Drawing.Color.Empty;
             this.ribbonGroup4.ItemSpacing = 2;
@@ -897,7 +897,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // showDialogButton4
             // 
-            this.showDialogButton4.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.showDialogButton4.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.showDialogButton4.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.showDialogButton4.ForeColor = System.Drawing.Color.Empty;
             this.showDialogButton4.Size = new System.Drawing.Size(16, 16);
@@ -1002,7 +1002,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem6
             // 
             this.menuItem6.Description = null;
-            this.menuItem6.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem6.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem6.ForeColor = System.Drawing.Color.Empty;
             this.menuItem6.Size = new System.Drawing.Size(80, 22);
             this.menuItem6.TabIndex = 0;
@@ -1025,20 +1025,20 @@ namespace CSharpWidgetsUIDemo
             this.toolBarButton3});
             this.qat1.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.qat1.ForeColor = System.Drawing.Color.Empty;
-            this.qat1.Position = Dalletro.Forms.Widgets.Widgets.Ribbon.QatPosition.AboveRibbon;
+            this.qat1.Position = Dalletro.Forms.Widgets.Widgets.Ribbon.QatPosition.TitleBar;
             this.qat1.ShowBorder = false;
             this.qat1.Size = new System.Drawing.Size(76, 22);
             this.qat1.StartOffset = 14;
             // 
             // toolBarButton2
             // 
-            this.toolBarButton2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton2.DropDown = this.popup6;
             this.toolBarButton2.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton2.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton2.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton2.Image")));
             this.toolBarButton2.Size = new System.Drawing.Size(31, 20);
-            this.toolBarButton2.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Split;
+            this.toolBarButton2.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Independant;
             this.toolBarButton2.TabIndex = 0;
             this.toolBarButton2.Text = "toolBarButton2";
             // 
@@ -1056,7 +1056,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem10
             // 
             this.menuItem10.Description = null;
-            this.menuItem10.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem10.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem10.ForeColor = System.Drawing.Color.Empty;
             this.menuItem10.Size = new System.Drawing.Size(79, 22);
             this.menuItem10.TabIndex = 0;
@@ -1064,7 +1064,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton3
             // 
-            this.toolBarButton3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton3.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton3.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton3.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton3.Image")));
@@ -1106,9 +1106,9 @@ namespace CSharpWidgetsUIDemo
             // 
             // ribbonActionMenuItem1
             // 
-            this.ribbonActionMenuItem1.Action = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonMenuItemAction.ShowQatBelowRibbon;
+            this.ribbonActionMenuItem1.Action = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonMenuItemAction.ShowBelow;
             this.ribbonActionMenuItem1.Description = null;
-            this.ribbonActionMenuItem1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.ribbonActionMenuItem1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.ribbonActionMenuItem1.ForeColor = System.Drawing.Color.Empty;
             this.ribbonActionMenuItem1.Ribbon = this.ribbon1;
             this.ribbonActionMenuItem1.Size = new System.Drawing.Size(196, 22);
@@ -1124,7 +1124,7 @@ namespace CSharpWidgetsUIDemo
             // 
             this.ribbonActionMenuItem2.Action = Dalletro.Forms.Widgets.Widgets.Ribbon.RibbonMenuItemAction.MinimizeRibbon;
             this.ribbonActionMenuItem2.Description = null;
-            this.ribbonActionMenuItem2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.ribbonActionMenuItem2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.ribbonActionMenuItem2.ForeColor = System.Drawing.Color.Empty;
             this.ribbonActionMenuItem2.Ribbon = this.ribbon1;
             this.ribbonActionMenuItem2.Size = new System.Drawing.Size(196, 22);
@@ -1142,18 +1142,18 @@ namespace CSharpWidgetsUIDemo
             // 
             this.menuItem1.Checked = true;
             this.menuItem1.Description = null;
-            this.menuItem1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem1.DropDown = this.popup7;
             this.menuItem1.ForeColor = System.Drawing.Color.Empty;
             this.menuItem1.Size = new System.Drawing.Size(196, 22);
-            this.menuItem1.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Split;
+            this.menuItem1.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Independant;
             this.menuItem1.TabIndex = 2;
             this.menuItem1.Text = "Checked menu item";
             // 
             // menuItem2
             // 
             this.menuItem2.Description = null;
-            this.menuItem2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem2.ForeColor = System.Drawing.Color.Empty;
             this.menuItem2.Image = ((System.Drawing.Bitmap)(resources.GetObject("menuItem2.Image")));
             this.menuItem2.Size = new System.Drawing.Size(196, 22);
@@ -1172,7 +1172,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // toolBarButton1
             // 
-            this.toolBarButton1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.toolBarButton1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.toolBarButton1.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.toolBarButton1.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton1.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton1.Image")));
@@ -1215,7 +1215,7 @@ namespace CSharpWidgetsUIDemo
             this.toolBarButton4.ForeColor = System.Drawing.Color.Empty;
             this.toolBarButton4.Image = ((System.Drawing.Bitmap)(resources.GetObject("toolBarButton4.Image")));
             this.toolBarButton4.Size = new System.Drawing.Size(73, 20);
-            this.toolBarButton4.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.DropDown;
+            this.toolBarButton4.SplitButtonStyle = Dalletro.Forms.Widgets.Widgets.SplitButtonStyle.Integral;
             this.toolBarButton4.TabIndex = 8;
             this.toolBarButton4.Text = "Theme";
             // 
@@ -1234,7 +1234,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem_BlueSkin
             // 
             this.menuItem_BlueSkin.Description = null;
-            this.menuItem_BlueSkin.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem_BlueSkin.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem_BlueSkin.ForeColor = System.Drawing.Color.Empty;
             this.menuItem_BlueSkin.Size = new System.Drawing.Size(81, 22);
             this.menuItem_BlueSkin.TabIndex = 0;
@@ -1244,7 +1244,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem_BlackSkin
             // 
             this.menuItem_BlackSkin.Description = null;
-            this.menuItem_BlackSkin.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem_BlackSkin.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem_BlackSkin.ForeColor = System.Drawing.Color.Empty;
             this.menuItem_BlackSkin.Size = new System.Drawing.Size(81, 22);
             this.menuItem_BlackSkin.TabIndex = 1;
@@ -1290,7 +1290,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // hyperlink_dalletro
             // 
-            this.hyperlink_dalletro.Effect = Dalletro.Forms.Widgets.Widgets.HyperlinkEffect.None;
+            this.hyperlink_dalletro.Effect = Dalletro.Forms.Widgets.Widgets.HyperlinkEffect.NeverUnderline;
             this.hyperlink_dalletro.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.hyperlink_dalletro.ForeColor = System.Drawing.Color.Empty;
             this.hyperlink_dalletro.Size = new System.Drawing.Size(41, 17);
@@ -1310,7 +1310,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // statusBarButton1
             // 
-            this.statusBarButton1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.statusBarButton1.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.statusBarButton1.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.statusBarButton1.ForeColor = System.Drawing.Color.Empty;
             this.statusBarButton1.Image = ((System.Drawing.Bitmap)(resources.GetObject("statusBarButton1.Image")));
@@ -1320,7 +1320,7 @@ namespace CSharpWidgetsUIDemo
             // 
             // statusBarButton2
             // 
-            this.statusBarButton2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.statusBarButton2.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.statusBarButton2.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.statusBarButton2.ForeColor = System.Drawing.Color.Empty;
             this.statusBarButton2.Image = ((System.Drawing.Bitmap)(resources.GetObject("statusBarButton2.Image")));
@@ -1341,7 +1341,7 @@ namespace CSharpWidgetsUIDemo
             // applicationMenuItem5
             // 
             this.applicationMenuItem5.Description = null;
-            this.applicationMenuItem5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.applicationMenuItem5.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.applicationMenuItem5.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.applicationMenuItem5.ForeColor = System.Drawing.Color.Empty;
             this.applicationMenuItem5.Location = new System.Drawing.Point(6, 172);
@@ -1352,7 +1352,7 @@ namespace CSharpWidgetsUIDemo
             // applicationMenuItem6
             // 
             this.applicationMenuItem6.Description = null;
-            this.applicationMenuItem6.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.applicationMenuItem6.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.applicationMenuItem6.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.applicationMenuItem6.ForeColor = System.Drawing.Color.Empty;
             this.applicationMenuItem6.Location = new System.Drawing.Point(6, 172);
@@ -1408,7 +1408,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem3
             // 
             this.menuItem3.Description = null;
-            this.menuItem3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem3.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem3.ForeColor = System.Drawing.Color.Empty;
             this.menuItem3.Size = new System.Drawing.Size(111, 22);
             this.menuItem3.TabIndex = 0;
@@ -1417,7 +1417,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem4
             // 
             this.menuItem4.Description = null;
-            this.menuItem4.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem4.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem4.ForeColor = System.Drawing.Color.Empty;
             this.menuItem4.Size = new System.Drawing.Size(111, 22);
             this.menuItem4.TabIndex = 1;
@@ -1426,7 +1426,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem11
             // 
             this.menuItem11.Description = null;
-            this.menuItem11.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem11.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem11.ForeColor = System.Drawing.Color.Empty;
             this.menuItem11.Size = new System.Drawing.Size(111, 22);
             this.menuItem11.TabIndex = 2;
@@ -1448,7 +1448,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem12
             // 
             this.menuItem12.Description = null;
-            this.menuItem12.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem12.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem12.ForeColor = System.Drawing.Color.Empty;
             this.menuItem12.Size = new System.Drawing.Size(99, 22);
             this.menuItem12.TabIndex = 0;
@@ -1457,7 +1457,7 @@ namespace CSharpWidgetsUIDemo
             // menuItem13
             // 
             this.menuItem13.Description = null;
-            this.menuItem13.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Default;
+            this.menuItem13.DisplayStyle = Dalletro.Forms.Widgets.Widgets.ToolBarButtonDisplayStyle.Image;
             this.menuItem13.ForeColor = System.Drawing.Color.Empty;
             this.menuItem13.Size = new System.Drawing.Size(99, 22);
             this.menuItem13.TabIndex = 1;
