@@ -210,6 +210,9 @@ Partial Public MustInherit Class WidgetBase
 		oBounds.Size = DefaultSize
 		iWidth = oBounds.Width
 		iHeight = oBounds.Height
+		' Padding and margin start at their defaults, which designer code leaves out.
+		oPadding = DefaultPadding
+		oMargin = DefaultMargin
 		Me.oBackColor = Color.White
 	End Sub
 #End Region
