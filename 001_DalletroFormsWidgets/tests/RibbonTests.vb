@@ -342,9 +342,6 @@ Public Class RibbonTests
         oMenu.Children.AddRange(New WidgetBase() {oOptions, oExit, New ApplicationMenuItem() With {.Text = " New"}, New ApplicationMenuItem() With {.Text = " Open"}})
         oMenu.OptionButton = oOptions
         oMenu.ExitButton = oExit
-        ' WidgetBase's constructor does not apply DefaultPadding (reported), so the recent-documents
-        ' column is set here as the menu's default asks.
-        oMenu.Padding = oMenu.DefaultPadding
         oMenu.SetBoundsCore(1, 1, 355, 216, Windows.Forms.BoundsSpecified.All)
         Return oMenu
     End Function
@@ -464,8 +461,10 @@ Public Class RibbonTests
         AnswerPromptsNo()
         Dim oBar As StatusBar = NewStatusBar()
         Dim oWidgets As WidgetBase() = oBar.Children.ToArray()
-        Assert.Equal(0, oWidgets(0).Left)
-        Assert.Equal(731 - 16, oWidgets(2).Bounds.Right)
+        ' The widgets lie inside the default padding of 2; the last ends 16 px (the grip) before
+        ' the padded right edge, 731 - 2.
+        Assert.Equal(2, oWidgets(0).Left)
+        Assert.Equal(731 - 2 - 16, oWidgets(2).Bounds.Right)
         Assert.Equal(oWidgets(1).Bounds.Right, oWidgets(2).Left)
         Assert.Equal(New Rectangle(oWidgets(1).Left - 3, 0, 731 - oWidgets(1).Left + 3, 22), oBar.ExtensionRect)
         Using oSurface As New DalletroStatusBar()
@@ -482,7 +481,8 @@ Public Class RibbonTests
         Dim oBar As StatusBar = NewStatusBar()
         oBar.ShowGrip = False
         LayOut(oBar)
-        Assert.Equal(731, oBar.Children(2).Bounds.Right)
+        ' Without the grip the last widget ends at the padded right edge, 731 less the padding of 2.
+        Assert.Equal(731 - 2, oBar.Children(2).Bounds.Right)
         Assert.False(oBar.Redirect(New Point(725, 16)))
         oBar.WidgetsInExtension = 0
         LayOut(oBar)

@@ -380,8 +380,9 @@ Public Class WidgetsATests
         LayOut(oMain)
         LayOut(oCheck)
         Dim oText As Size = Windows.Forms.TextRenderer.MeasureText("Private customer", oTextFont)
-        Assert.Equal(New Size(oText.Width + 13 + 3, oText.Height), oCheck.Size)
-        Assert.Equal(New Rectangle(10, 10 + (oText.Height - 13) \ 2, 13, 13), oCheck.CheckRect)
+        ' The default padding of 2 adds 4 to each axis, and the box sits inside it at (12, 12).
+        Assert.Equal(New Size(oText.Width + 13 + 3 + 4, oText.Height + 4), oCheck.Size)
+        Assert.Equal(New Rectangle(12, 12 + (oText.Height - 13) \ 2, 13, 13), oCheck.CheckRect)
         Dim iChanges As Integer = 0
         AddHandler oCheck.CheckedChanged, Sub() iChanges += 1
         Dim oStates As New List(Of Windows.Forms.CheckState)
@@ -398,7 +399,7 @@ Public Class WidgetsATests
             Dim oBox As Rectangle = oCheck.CheckRect
             Assert.Equal(0, CountPixels(oBitmap, New Rectangle(oBox.X, oBox.Y, 11, 11), Function(c) c.ToArgb() = Color.Magenta.ToArgb()))
             Assert.Equal(0, CountPixels(oBitmap, New Rectangle(0, 0, oBox.X, 100), Function(c) c.ToArgb() <> Color.Magenta.ToArgb()))
-            Assert.True(CountPixels(oBitmap, New Rectangle(26, 10, oText.Width, oText.Height), AddressOf IsDark) > 5)
+            Assert.True(CountPixels(oBitmap, New Rectangle(28, 12, oText.Width, oText.Height), AddressOf IsDark) > 5)
         End Using
     End Sub
 
@@ -415,7 +416,8 @@ Public Class WidgetsATests
         oMrs.Location = New Point(10, 35)
         LayOut(oMr)
         LayOut(oMrs)
-        Assert.Equal(New Rectangle(10, 10 + (oMr.Height - 13) \ 2, 13, 13), oMr.CircleBounds)
+        ' The circle sits inside the default padding of 2: at the left of (12, 12, Width - 4, Height - 4).
+        Assert.Equal(New Rectangle(12, 12 + (oMr.Height - 4 - 13) \ 2, 13, 13), oMr.CircleBounds)
         Dim oChanges As New List(Of String)
         AddHandler oMr.CheckedChanged, Sub() oChanges.Add("Mr " & oMr.Checked)
         AddHandler oMrs.CheckedChanged, Sub() oChanges.Add("Mrs " & oMrs.Checked)
@@ -490,11 +492,12 @@ Public Class WidgetsATests
         Dim oLabel As New Label() With {.Text = "Text", .Image = oImage, .AutoSize = False}
         Dim oMain As Panel = NewPanel(200, 100, oLabel)
         oLabel.SetBounds(0, 0, 100, 50, Windows.Forms.BoundsSpecified.All)
+        ' The area shared is the one inside the default padding of 2: (2, 2, 96, 46).
         Dim oCases As New Dictionary(Of Windows.Forms.TextImageRelation, Point) From {
-            {Windows.Forms.TextImageRelation.ImageBeforeText, New Point(0, 20)},
-            {Windows.Forms.TextImageRelation.TextBeforeImage, New Point(90, 20)},
-            {Windows.Forms.TextImageRelation.ImageAboveText, New Point(45, 0)},
-            {Windows.Forms.TextImageRelation.TextAboveImage, New Point(45, 40)},
+            {Windows.Forms.TextImageRelation.ImageBeforeText, New Point(2, 20)},
+            {Windows.Forms.TextImageRelation.TextBeforeImage, New Point(88, 20)},
+            {Windows.Forms.TextImageRelation.ImageAboveText, New Point(45, 2)},
+            {Windows.Forms.TextImageRelation.TextAboveImage, New Point(45, 38)},
             {Windows.Forms.TextImageRelation.Overlay, New Point(45, 20)}}
         For Each oCase In oCases
             oLabel.TextImageRelation = oCase.Key
@@ -511,7 +514,7 @@ Public Class WidgetsATests
         oLabel.ImageAlign = ContentAlignment.BottomRight
         LayOut(oLabel)
         Using oBitmap As Bitmap = PaintOn(oLabel, 200, 100)
-            Assert.Equal(100, CountPixels(oBitmap, New Rectangle(0, 40, 10, 10), Function(c) c.ToArgb() = Color.Red.ToArgb()))
+            Assert.Equal(100, CountPixels(oBitmap, New Rectangle(2, 38, 10, 10), Function(c) c.ToArgb() = Color.Red.ToArgb()))
         End Using
         Assert.Equal(New Size(100, 50), oLabel.Size)
     End Sub

@@ -104,12 +104,13 @@ Public Class WidgetsBTests
         Dim oValues As New List(Of Integer)
         AddHandler oBar.ValueChanged, Sub(s) oValues.Add(oBar.Value)
         LayOut(oBar)
-        ' The + button is the last 16 px, the - button the first; the line lies between.
+        ' Inside the default padding of 2 (x 12 to 148): the + button is the last 16 px, the -
+        ' button the first; the line lies between.
         Click(oPanel, 142, 28)
         Click(oPanel, 142, 28)
         Click(oPanel, 15, 28)
-        ' 27 px into the 108 px line is a quarter of the range.
-        oPanel.OnMouseDown(MouseAt(26 + 27, 28))
+        ' 26 px into the 104 px line (from x 28) is a quarter of the range.
+        oPanel.OnMouseDown(MouseAt(28 + 26, 28))
         oPanel.OnMouseMove(MouseAt(400, 28))
         oPanel.OnMouseUp(MouseAt(400, 28))
         Assert.Equal(New Integer() {60, 70, 60, 25, 100}, oValues.ToArray())
@@ -253,10 +254,11 @@ Public Class WidgetsBTests
         LayOut(oBar)
         Dim iText As Integer = Windows.Forms.TextRenderer.MeasureText("Save", oBar.Font).Width
         Dim iBoth As Integer = Windows.Forms.TextRenderer.MeasureText("Open", oBar.Font).Width
-        Assert.Equal(New Rectangle(0, 0, 20, 24), oImage.Bounds)
-        Assert.Equal(New Rectangle(20, 0, 6, 24), oSeparator.Bounds)
-        Assert.Equal(New Rectangle(26, 0, iText + 4, 24), oText.Bounds)
-        Assert.Equal(New Rectangle(30 + iText, 0, 16 + 4 + 2 + iBoth + 11, 24), oBoth.Bounds)
+        ' The row lies inside the toolbar's default padding of 1: from x 1, at y 1, 24 - 2 high.
+        Assert.Equal(New Rectangle(1, 1, 20, 22), oImage.Bounds)
+        Assert.Equal(New Rectangle(21, 1, 6, 22), oSeparator.Bounds)
+        Assert.Equal(New Rectangle(27, 1, iText + 4, 22), oText.Bounds)
+        Assert.Equal(New Rectangle(31 + iText, 1, 16 + 4 + 2 + iBoth + 11, 22), oBoth.Bounds)
         Dim oClicked As New List(Of Object)
         AddHandler oText.Click, Sub(s, e) oClicked.Add(s)
         AddHandler oImage.Click, Sub(s, e) oClicked.Add(s)
@@ -470,9 +472,10 @@ Public Class WidgetsBTests
         Dim oA As New ToolBarSeparator(), oB As New ToolBarSeparator()
         oStack.Children.AddRange(New WidgetBase() {oA, oB})
         LayOut(oStack)
-        Assert.Equal(New Rectangle(0, 1, 100, 5), oA.Bounds)
-        Assert.Equal(New Rectangle(0, 8, 100, 5), oB.Bounds)
-        ' Horizontally 6 + 40 + 6 px overflow a 50 px wide container.
+        ' Inside the default padding of 2: 96 px wide from x 2, the first 1 px below y 2.
+        Assert.Equal(New Rectangle(2, 3, 96, 5), oA.Bounds)
+        Assert.Equal(New Rectangle(2, 10, 96, 5), oB.Bounds)
+        ' Horizontally 6 + 40 + 6 px overflow a 50 px wide container, from x 2 and 20 - 4 high.
         Dim oScroll As New ScrollableStackLayoutContainer()
         oScroll.SetBounds(0, 0, 50, 20, BoundsSpecified.All)
         Dim oBar As New ProgressBar() With {.Size = New Size(40, 16)}, oLast As New ToolBarSeparator()
@@ -481,7 +484,7 @@ Public Class WidgetsBTests
         Dim oPrevious As WidgetBase = oScroll.Children(0), oNext As WidgetBase = oScroll.Children(1)
         Assert.Equal({False, True}, {oPrevious.Enabled, oNext.Enabled})
         oScroll.ScrollH(-6)
-        Assert.Equal(New Rectangle(40, 0, 6, 20), oLast.Bounds)
+        Assert.Equal(New Rectangle(42, 2, 6, 16), oLast.Bounds)
         Assert.Equal({True, False}, {oPrevious.Enabled, oNext.Enabled})
     End Sub
 
