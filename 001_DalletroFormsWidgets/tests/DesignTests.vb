@@ -14,11 +14,29 @@ Imports Dalletro.Forms.Widgets.Widgets.Ribbon
 ''' throws from, and an undisposable designer ends the process when it is finalized.
 ''' </summary>
 Public Class DesignTests
+    Implements IDisposable
+
+    Private ReadOnly colHosts As New List(Of IDesignerHost)
+
+    ''' <summary>
+    ''' A designer action that Mono stops midway leaves its transaction open on the host. Each is
+    ''' cancelled here, innermost first, so that no finalizer later cancels them out of order.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each oHost As IDesignerHost In colHosts
+            Dim oStack = CType(CObj(oHost).GetType().GetField("_transactions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oHost), Stack)
+            For i As Integer = 1 To oStack.Count
+                CType(oStack.Peek(), DesignerTransaction).Cancel()
+            Next
+        Next
+    End Sub
+
     Private Function NewHost() As IDesignerHost
         Dim oSurface As New DesignSurface()
         CType(oSurface.GetService(GetType(IServiceContainer)), IServiceContainer).AddService(GetType(IMenuCommandService), New MenuCommandService(oSurface))
         oSurface.BeginLoad(GetType(Windows.Forms.Form))
-        Return CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        colHosts.Add(CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost))
+        Return colHosts.Last()
     End Function
 
     Private Function Create(Of T As IComponent)(ByVal oHost As IDesignerHost) As T

@@ -22,7 +22,6 @@ Namespace Widgets
         Public Sub New()
             Me.oColorItems = New List(Of ColorPickerItem)
             Me.oItemSize = New Size(12, 12)
-            Me.oPadding = Me.DefaultPadding
             Me.oColors = New ColorCollection(Me)
             For Each oColor As Color In New Color() {Color.FromArgb(192, 0, 0), Color.Red, Color.FromArgb(255, 192, 0), Color.Yellow, Color.FromArgb(146, 208, 80), _
                                                      Color.FromArgb(0, 176, 80), Color.FromArgb(0, 176, 240), Color.FromArgb(0, 112, 192), Color.FromArgb(0, 32, 96), Color.FromArgb(112, 48, 160)}

@@ -36,15 +36,13 @@ Namespace Widgets
         Protected iLastCaretTranslatedPosition As Integer
 
         ''' <summary>
-        ''' Creates the empty buffer, the empty selection and the caret at 0. The margin is the
-        ''' default one, since the Margin setter takes no value.
+        ''' Creates the empty buffer, the empty selection and the caret at 0.
         ''' </summary>
         Public Sub New()
             MyBase.New()
             oBuffer = New TextBuffer()
             oSelection = New TextFieldSelection()
             oCaret = New Caret(Me)
-            oMargin = DefaultMargin
         End Sub
 
         Public Overrides ReadOnly Property DefaultSize() As System.Drawing.Size
