@@ -89,6 +89,8 @@ Partial Public Class Trendy
                 oBorderPen = New Pen(oColorTable.BorderColor)
 
                 oGlyphBrush = New SolidBrush(oColorTable.GlyphColor1)
+                oInactiveGlyphBrush = New SolidBrush(oColorTable.DisabledBorder)
+                oSelectedButtonColors.Colors = New Color() {oColorTable.ButtonSelectedColor1, oColorTable.ButtonSelectedColor2, oColorTable.ButtonSelectedColor3, oColorTable.ButtonSelectedColor4}
                 oFormRenderer.ColorTable = oColorTable.AssociatedFormColorTable
 
                 ' Raised last so handlers paint with the new pen, brush and form colour table.

@@ -414,7 +414,8 @@ Public Class DalletroForm
 
     ''' <summary>
     ''' With WParam zero, LParam points to a single RECT. Otherwise it points to NCCALCSIZE_PARAMS,
-    ''' whose proposed rectangle is rebuilt from the WINDOWPOS and copied into oBefore1.
+    ''' whose proposed rectangle is rebuilt from the WINDOWPOS (taken as it is when there is no
+    ''' WINDOWPOS) and copied into oBefore1.
     ''' </summary>
     Private Sub CalculateNonClientArea(ByRef m As Message)
         Dim oRect As RECT
@@ -437,10 +438,14 @@ Public Class DalletroForm
             oParams = CType(Marshal.PtrToStructure(m.LParam,
                     GetType(Win32.NCCALCSIZE_PARAMS)), Win32.NCCALCSIZE_PARAMS)
 
-            oWindowPos = CType(Marshal.PtrToStructure(oParams.pLppos,
-                               GetType(Win32.WINDOWPOS)), Win32.WINDOWPOS)
+            If oParams.pLppos = IntPtr.Zero Then
+                oParams.oProposed = New RECT(AdjustRectangle(oParams.oProposed.ToRectangle))
+            Else
+                oWindowPos = CType(Marshal.PtrToStructure(oParams.pLppos,
+                                   GetType(Win32.WINDOWPOS)), Win32.WINDOWPOS)
 
-            oParams.oProposed = New RECT(AdjustRectangle(New Rectangle(oWindowPos.x, oWindowPos.y, oWindowPos.cx, oWindowPos.cy)))
+                oParams.oProposed = New RECT(AdjustRectangle(New Rectangle(oWindowPos.x, oWindowPos.y, oWindowPos.cx, oWindowPos.cy)))
+            End If
             oParams.oBefore1 = oParams.oProposed
 
             Marshal.StructureToPtr(oParams, m.LParam, False)
