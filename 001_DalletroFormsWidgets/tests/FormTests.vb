@@ -26,6 +26,16 @@ Public Class FormTests
         ' A user's first drag of the frame: the theme lays out on the window's own client area.
         oForm.Size = New Size(420, 320)
         WaitFor(Function() oForm.Width = 420 AndAlso (Not oForm.UseSkin OrElse oForm.ClientSize.Width = 420))
+        ' The window manager may still move the window: wait until it stays put.
+        Dim oAt As Point = oForm.PointToScreen(Point.Empty)
+        Dim oStill As Stopwatch = Stopwatch.StartNew()
+        WaitFor(Function()
+                    If oForm.PointToScreen(Point.Empty) <> oAt Then
+                        oAt = oForm.PointToScreen(Point.Empty)
+                        oStill.Restart()
+                    End If
+                    Return oStill.ElapsedMilliseconds > 150
+                End Function)
         Return oForm
     End Function
 
