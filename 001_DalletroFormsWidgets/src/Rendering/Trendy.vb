@@ -93,7 +93,7 @@ Partial Public Class Trendy
                 oSelectedButtonColors.Colors = New Color() {oColorTable.ButtonSelectedColor1, oColorTable.ButtonSelectedColor2, oColorTable.ButtonSelectedColor3, oColorTable.ButtonSelectedColor4}
                 oFormRenderer.ColorTable = oColorTable.AssociatedFormColorTable
 
-                ' Raised last so handlers paint with the new pen, brush and form colour table.
+                ' Raised last so handlers paint with the new pen, brushes and form colour table.
                 RaiseEvent RedrawNeeded()
             End If
         End Set
