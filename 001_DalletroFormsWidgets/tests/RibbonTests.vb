@@ -549,4 +549,26 @@ Public Class RibbonTests
         Click(oMenu, New Point(oMenu.Left + oList.Left + 20, oMenu.Top + oList.Top + oItems(0).Top + 9))
         Assert.Equal("c:\doc2.ext", oClicked.FileName)
     End Sub
+    <Fact>
+    Public Sub C12_RibbonComboBoxArrowStripAndItems()
+        ' FormRibbon's size combo in its stack layout: twelve sizes, drop-down list, 45x23.
+        Dim oCombo As New RibbonComboBox() With {.Font = oFont, .DropDownStyle = Windows.Forms.ComboBoxStyle.DropDownList, .DropDownSize = New Size(120, 80), .Padding = New Windows.Forms.Padding(0, 0, 16, 0), .Size = New Size(45, 23)}
+        oCombo.Items.AddRange(New Object() {"10", "12", "14", "16", "18", "20", "22", "24", "34", "36", "48", "72"})
+        Dim oStack As New RibbonStackLayout() With {.Font = oFont}
+        oStack.Children.Add(oCombo)
+        oStack.SetBoundsCore(0, 0, 175, 24, Windows.Forms.BoundsSpecified.All)
+        LayOut(oStack)
+        LayOut(oCombo)
+        Dim oArrow As ComboBoxButton = oCombo.Children.Cast(Of WidgetBase).OfType(Of ComboBoxButton).Single()
+        Assert.Equal(ComboBoxButtonMode.Ribbon, oArrow.GetMode())
+        Assert.Equal(New Rectangle(oCombo.Width - oCombo.Margin.Right - 15, oCombo.Margin.Top, 15, oCombo.Height - oCombo.Margin.Vertical), oArrow.Bounds)
+        Assert.Equal(12, oCombo.Items.Count)
+        ' The ribbon arrow is a bare small glyph: no border, no background while the combo is cold.
+        Using oBitmap As New Bitmap(oCombo.Width, oCombo.Height), g As Graphics = Graphics.FromImage(oBitmap)
+            g.Clear(Color.White)
+            oArrow.OnPaint(New PaintWidgetArgs(g, New Rectangle(Point.Empty, oBitmap.Size), ToolkitManager.GetInstance.Renderer))
+            Assert.Equal(Color.White.ToArgb(), oBitmap.GetPixel(oArrow.Left, oArrow.Top).ToArgb())
+            Assert.Contains(Enumerable.Range(0, oArrow.Width * oArrow.Height).Select(Function(i) oBitmap.GetPixel(oArrow.Left + i Mod oArrow.Width, oArrow.Top + i \ oArrow.Width)), Function(c) c.ToArgb() <> Color.White.ToArgb())
+        End Using
+    End Sub
 End Class
