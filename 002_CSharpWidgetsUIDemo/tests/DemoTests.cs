@@ -8,9 +8,12 @@ using System.Windows.Forms;
 using Dalletro.Forms.Widgets;
 using Dalletro.Forms.Widgets.Rendering;
 using Dalletro.Forms.Widgets.Widgets;
+using Dalletro.Forms.Widgets.Widgets.Ribbon;
 using Xunit;
 using Label = Dalletro.Forms.Widgets.Widgets.Label;
 using ListBox = Dalletro.Forms.Widgets.Widgets.ListBox;
+using StatusBar = Dalletro.Forms.Widgets.Widgets.StatusBar;
+using VScrollBar = Dalletro.Forms.Widgets.Widgets.VScrollBar;
 
 namespace CSharpWidgetsUIDemo.Tests
 {
@@ -47,6 +50,12 @@ namespace CSharpWidgetsUIDemo.Tests
 		public static void Set(object o, string sField, object oValue)
 		{
 			o.GetType().GetField(sField, BindingFlags.NonPublic | BindingFlags.Instance).SetValue(o, oValue);
+		}
+
+		/// <summary>The form's handler as a delegate, as its InitializeComponent subscribes it.</summary>
+		public static T Handler<T>(object o, string sHandler) where T : class
+		{
+			return Delegate.CreateDelegate(typeof(T), o, o.GetType().GetMethod(sHandler, BindingFlags.NonPublic | BindingFlags.Instance)) as T;
 		}
 
 		public static object Get(object o, string sField)
@@ -91,11 +100,16 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A2_RibbonButtonOpensFormRibbonWhichStopsInItsInitializeComponent()
+		public void A2_RibbonButtonOpensFormRibbonWhichStopsWhenTheRibbonTakesItsTabBar()
 		{
+			// FormRibbon's surfaces pass the licence check; then InitializeComponent gives the
+			// ribbon, already on its live DalletroRibbon, its tab bar: the tab bar rebuilds its tab
+			// buttons and repaints, which needs its surface bounds (hidden string).
 			FormMain oMain = DemoHost.Behind<FormMain>();
-			Exception e = Record.Exception(() => DemoHost.Raise(oMain, "button_ribbon_Click", oMain, EventArgs.Empty));
-			Assert.NotNull(e);
+			var e = Assert.Throws<MissingMemberException>(() => DemoHost.Raise(oMain, "button_ribbon_Click", oMain, EventArgs.Empty));
+			Assert.Contains("WidgetBase.get_BoundsInSurface", e.StackTrace);
+			Assert.Contains("RibbonTabBar.RefreshButtonCollection", e.StackTrace);
+			Assert.Contains("Ribbon.set_TabBar", e.StackTrace);
 			Assert.Contains("FormRibbon.InitializeComponent", e.StackTrace);
 			Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f is FormRibbon);
 		}
@@ -151,32 +165,88 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A6_FontWorkerKeepsOnlyFamiliesWithRegular()
+		public void A5_LoadPutsThreeRecentDocumentsInTheApplicationMenu()
 		{
+			// FormRibbon's application menu (Options, Exit, four items, 355x216) and its worker.
 			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
-			var oWorker = new BackgroundWorker();
-			oWorker.DoWork += (s, e) => DemoHost.Raise(oRibbon, "backgroundWorker_Fonts_DoWork", s, e);
-			var oDone = new System.Threading.ManualResetEvent(false);
-			oWorker.RunWorkerCompleted += (s, e) => oDone.Set();
-			oWorker.RunWorkerAsync();
-			Assert.True(oDone.WaitOne(30000));
-			var oFonts = (System.Collections.Generic.List<FontFamily>)DemoHost.Get(oRibbon, "oFonts");
-			var oExpected = new System.Drawing.Text.InstalledFontCollection().Families.Where(f => f.IsStyleAvailable(FontStyle.Regular)).Select(f => f.Name);
-			Assert.NotEmpty(oFonts);
-			Assert.Equal(oExpected, oFonts.Select(f => f.Name));
+			var oMenu = new ApplicationMenu { Font = new Font("Microsoft Sans Serif", 8.25F), LayoutType = StackLayoutType.Vertical, Location = new Point(1, 1), Size = new Size(355, 216) };
+			var oOptions = new Dalletro.Forms.Widgets.Widgets.Button { Text = "Options", Size = new Size(70, 20) };
+			var oExit = new Dalletro.Forms.Widgets.Widgets.Button { Text = "Exit", Size = new Size(70, 20) };
+			oMenu.Children.AddRange(new WidgetBase[] { oOptions, oExit, new ApplicationMenuItem { Text = " New" }, new ApplicationMenuItem { Text = " Open" }, new ApplicationMenuItem { Text = " Save" }, new ApplicationMenuItem { Text = " Print" } });
+			oMenu.OptionButton = oOptions;
+			oMenu.ExitButton = oExit;
+			DemoHost.Set(oRibbon, "applicationMenu1", oMenu);
+			DemoHost.Set(oRibbon, "backgroundWorker_Fonts", new BackgroundWorker());
+			DemoHost.Raise(oRibbon, "FormRibbon_Load", oRibbon, EventArgs.Empty);
+
+			DemoHost.LayOut(oMenu);
+			var oList = oMenu.Children.Cast<WidgetBase>().OfType<RecentDocumentsList>().Single();
+			DemoHost.LayOut(oList);
+			var oItems = oList.Children.Cast<WidgetBase>().OfType<RecentDocItem>().ToArray();
+			Assert.Equal(new[] { "c:\\template.ext", "c:\\my document1.ext", "c:\\my document2.ext" }, oItems.Select(i => i.Text));
+			Assert.All(oItems, i => Assert.True(i.Visible && i.Top >= 0 && i.Bounds.Bottom <= oList.Height));
 		}
 
 		[Fact]
-		public void A7_FontItemIsDrawnInItsOwnFace()
+		public void A6_FontWorkerBindsOnlyRegularFamiliesToTheFontCombo()
+		{
+			// FormRibbon's font combo and worker, joined as its InitializeComponent joins them; the
+			// load starts the worker.
+			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
+			var oCombo = new RibbonComboBox { DrawMode = ListBoxDrawMode.OwnerDraw, DropDownSize = new Size(120, 200), DropDownStyle = ComboBoxStyle.DropDownList, Size = new Size(120, 23) };
+			var oWorker = new BackgroundWorker();
+			oWorker.DoWork += DemoHost.Handler<DoWorkEventHandler>(oRibbon, "backgroundWorker_Fonts_DoWork");
+			oWorker.RunWorkerCompleted += DemoHost.Handler<RunWorkerCompletedEventHandler>(oRibbon, "backgroundWorker_Fonts_RunWorkerCompleted");
+			var oDone = new System.Threading.ManualResetEvent(false);
+			oWorker.RunWorkerCompleted += (s, e) => oDone.Set();
+			DemoHost.Set(oRibbon, "ribbonComboBox_Fonts", oCombo);
+			DemoHost.Set(oRibbon, "backgroundWorker_Fonts", oWorker);
+			DemoHost.Set(oRibbon, "applicationMenu1", new ApplicationMenu());
+			DemoHost.Raise(oRibbon, "FormRibbon_Load", oRibbon, EventArgs.Empty);
+			Assert.True(oDone.WaitOne(30000));
+
+			var oExpected = new System.Drawing.Text.InstalledFontCollection().Families.Where(f => f.IsStyleAvailable(FontStyle.Regular)).Select(f => f.Name).ToArray();
+			Assert.NotEmpty(oExpected);
+			Assert.Equal(oExpected, ((System.Collections.Generic.List<FontFamily>)oCombo.DataSource).Select(f => f.Name));
+			// The drop-down list is bound to them: its scroll range counts the bound rows.
+			var oList = (ListBox)DemoHost.Get(oCombo, "oListBox");
+			Assert.Equal(oExpected.Length, oList.Children.Cast<WidgetBase>().OfType<VScrollBar>().Single().Maximum);
+		}
+
+		[Fact]
+		public void A7_FontComboRaisesDrawListItemAndEachFontIsDrawnInItsOwnFace()
 		{
 			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
-			FontFamily oFamily = FontFamily.GenericSansSerif;
-			using (var oBitmap = new Bitmap(200, 24))
+			var oCombo = new RibbonComboBox { DrawMode = ListBoxDrawMode.OwnerDraw, DropDownSize = new Size(120, 200), DropDownStyle = ComboBoxStyle.DropDownList };
+			oCombo.DrawListItem += DemoHost.Handler<Dalletro.Forms.Widgets.Widgets.ComboBox.DrawListItemEventHandler>(oRibbon, "ribbonComboBox_Fonts_DrawListItem");
+			var oDrawn = new System.Collections.Generic.List<DrawListItemEventArgs>();
+			oCombo.DrawListItem += a => oDrawn.Add(a);
+			var oFamilies = new System.Collections.Generic.List<FontFamily> { FontFamily.GenericMonospace, FontFamily.GenericSerif, FontFamily.GenericSansSerif };
+			oCombo.DataSource = oFamilies;
+
+			// The drop-down list as its popup holds it. Its paint stops at its scroll bar's surface
+			// bounds (hidden string); the rows are its foreground, which the paint draws next.
+			var oList = (ListBox)DemoHost.Get(oCombo, "oListBox");
+			oList.Size = oCombo.DropDownSize;
+			DemoHost.LayOut(oList);
+			using (var oBitmap = new Bitmap(120, 200))
 			using (Graphics g = Graphics.FromImage(oBitmap))
 			{
-				g.Clear(Color.White);
-				DemoHost.Raise(oRibbon, "ribbonComboBox_Fonts_DrawListItem", new DrawListItemEventArgs(oFamily, g, new Rectangle(0, 0, 200, 24)));
-				Assert.Contains(Enumerable.Range(0, 200 * 24).Select(i => oBitmap.GetPixel(i % 200, i / 200)), c => c.R < 128);
+				var oArgs = new PaintWidgetArgs(g, new Rectangle(0, 0, 120, 200), ToolkitManager.GetInstance().Renderer);
+				Assert.Contains("get_BoundsInSurface", Assert.Throws<MissingMemberException>(() => DemoHost.Raise(oList, "OnPaint", oArgs)).StackTrace);
+				using (var oExpected = (Bitmap)oBitmap.Clone())
+				using (Graphics gExpected = Graphics.FromImage(oExpected))
+				{
+					DemoHost.Raise(oList, "OnDrawForeground", oArgs);
+					Assert.Equal(oFamilies, oDrawn.Select(a => a.Item));
+					Assert.Equal(new[] { 1, 19, 37 }, oDrawn.Select(a => a.ItemBounds.Top));
+					// Each row holds its family's name set in that family at 12 points.
+					foreach (var a in oDrawn)
+						using (var oFont = new Font((FontFamily)a.Item, 12))
+							TextRenderer.DrawText(gExpected, ((FontFamily)a.Item).Name, oFont, a.ItemBounds, Color.Black, TextFormatFlags.PreserveGraphicsTranslateTransform | TextFormatFlags.PreserveGraphicsClipping);
+					Assert.True(Enumerable.Range(0, 120 * 200).All(i => oBitmap.GetPixel(i % 120, i / 120) == oExpected.GetPixel(i % 120, i / 120)));
+					Assert.Contains(Enumerable.Range(0, 120 * 18).Select(i => oBitmap.GetPixel(i % 120, 1 + i / 120)), c => c.R < 128);
+				}
 			}
 		}
 
@@ -202,17 +272,34 @@ namespace CSharpWidgetsUIDemo.Tests
 		[Fact]
 		public void A9_ZoomSliderSetsLabelAndProgressBar()
 		{
+			// FormRibbon's status bar: progress bar, then the "NN %" label and the slider at the
+			// right, joined to the form's handler as its InitializeComponent joins them.
 			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
-			var oTrackBar = new Dalletro.Forms.Widgets.Widgets.TrackBar();
-			var oLabel = new Label();
-			var oProgress = new Dalletro.Forms.Widgets.Widgets.ProgressBar();
+			var oProgress = new Dalletro.Forms.Widgets.Widgets.ProgressBar { Margin = new Padding(2), Size = new Size(120, 16), ShowPercentage = true };
+			var oLabel = new Label { Size = new Size(34, 17), Text = "50 %" };
+			var oTrackBar = new Dalletro.Forms.Widgets.Widgets.TrackBar { Padding = new Padding(0), Size = new Size(140, 18) };
+			oTrackBar.ValueChanged += DemoHost.Handler<Dalletro.Forms.Widgets.Widgets.TrackBar.ValueChangedEventHandler>(oRibbon, "trackBar1_ValueChanged");
+			var oStatusBar = new StatusBar { ShowGrip = true, WidgetsInExtension = 2, Size = new Size(731, 22) };
+			oStatusBar.Children.AddRange(new WidgetBase[] { oProgress, oLabel, oTrackBar });
 			DemoHost.Set(oRibbon, "trackBar1", oTrackBar);
 			DemoHost.Set(oRibbon, "label_progress", oLabel);
 			DemoHost.Set(oRibbon, "progressBar_status", oProgress);
-			oTrackBar.ValueChanged += s => DemoHost.Raise(oRibbon, "trackBar1_ValueChanged", s);
-			oTrackBar.Value = 70;
-			Assert.Equal("70 %", oLabel.Text);
-			Assert.Equal(70, oProgress.Value);
+			DemoHost.LayOut(oStatusBar);
+			DemoHost.LayOut(oTrackBar);
+
+			// The + button is the slider's last 16 px; a click steps by 10.
+			int y = oTrackBar.Top + 9;
+			DemoHost.Friend(oStatusBar, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, oTrackBar.Bounds.Right - 8, y, 0));
+			DemoHost.Friend(oStatusBar, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, oTrackBar.Bounds.Right - 8, y, 0));
+			Assert.Equal("60 %", oLabel.Text);
+			Assert.Equal(60, oProgress.Value);
+			// A drag from a quarter of the line (16 px in, 108 px long) past its right end.
+			DemoHost.Friend(oStatusBar, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, oTrackBar.Left + 16 + 27, y, 0));
+			Assert.Equal("25 %", oLabel.Text);
+			DemoHost.Friend(oStatusBar, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 1, oTrackBar.Bounds.Right + 50, y, 0));
+			DemoHost.Friend(oStatusBar, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, oTrackBar.Bounds.Right + 50, y, 0));
+			Assert.Equal("100 %", oLabel.Text);
+			Assert.Equal(100, oProgress.Value);
 		}
 
 		[Fact]
