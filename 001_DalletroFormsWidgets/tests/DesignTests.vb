@@ -136,6 +136,44 @@ Public Class DesignTests
         Assert.True(CBool(oCopy.ShowFooter))
     End Sub
 
+    ''' <summary>
+    ''' The gallery editor's own choices, reached as the collection editor form reaches them.
+    ''' </summary>
+    Private Class GalleryEditorProbe
+        Inherits GalleryItemsCollectionEditor
+
+        Public Sub New()
+            MyBase.New(GetType(WidgetCollection))
+        End Sub
+
+        Public Function Items(ByVal oValue As Object) As Object()
+            Return GetItems(oValue)
+        End Function
+
+        Public Function NewItemTypes() As Type()
+            Return CreateNewItemTypes()
+        End Function
+
+        Public Function CanRemove(ByVal oValue As Object) As Boolean
+            Return CanRemoveInstance(oValue)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub H21_GalleryItemsEditorHidesAndKeepsTheScrollBar()
+        Dim oGallery As New Gallery()
+        Dim oButton As New GalleryButton(), oHeading As New MenuHeading()
+        oGallery.Children.AddRange(New WidgetBase() {oButton, oHeading})
+        Dim oProperty = TypeDescriptor.GetProperties(oGallery)("Children")
+        Assert.IsType(Of GalleryItemsCollectionEditor)(oProperty.GetEditor(GetType(UITypeEditor)))
+        Dim oEditor As New GalleryEditorProbe()
+        Assert.Equal(New Object() {oButton, oHeading}, oEditor.Items(oGallery.Children))
+        Assert.Equal(New Type() {GetType(GalleryButton), GetType(MenuHeading)}, oEditor.NewItemTypes())
+        Dim oBar = oGallery.Children.OfType(Of GalleryVScrollBar)().Single()
+        Assert.False(oEditor.CanRemove(oBar))
+        Assert.True(oEditor.CanRemove(oButton))
+    End Sub
+
     <Fact>
     Public Sub H25_DataMemberAndMultilineTextEditors()
         Dim oEditors = {TypeDescriptor.GetProperties(GetType(ListBox))("DisplayMember").GetEditor(GetType(UITypeEditor)),

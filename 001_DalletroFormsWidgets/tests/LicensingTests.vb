@@ -27,41 +27,43 @@ Public Class LicensingTests
     ''' and returns the captions of the message boxes that followed (each answered by TestHost).
     ''' </summary>
     Private Shared Function SelectLicenceFile(ByVal oDialog As FormInstallLicense, ByVal sFile As String) As List(Of String)
-        Dim oCaptions As New List(Of String)
         Dim bPicked As Boolean = False
-        Dim oIdle As EventHandler = Sub()
-                                        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                            Dim sType As String = oForm.GetType().FullName
-                                            If sType.Contains("MessageBox") AndAlso Not oCaptions.Contains(oForm.Text) Then
-                                                oCaptions.Add(oForm.Text)
-                                            ElseIf sType.Contains("DialogForm") AndAlso Not bPicked Then
-                                                Dim oAll As New List(Of Control)
-                                                Dim oWalk As Action(Of Control) = Nothing
-                                                oWalk = Sub(c)
-                                                            oAll.Add(c)
-                                                            For Each oChild As Control In c.Controls
-                                                                oWalk(oChild)
-                                                            Next
-                                                        End Sub
-                                                oWalk(oForm)
-                                                Dim oName As Control = oAll.OfType(Of Windows.Forms.ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                                                Dim oOpen As Windows.Forms.Button = oAll.OfType(Of Windows.Forms.Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
-                                                If oName IsNot Nothing AndAlso oOpen IsNot Nothing Then
-                                                    bPicked = True
-                                                    oName.Text = sFile
-                                                    oOpen.PerformClick()
-                                                End If
+        TestHost.colAnsweredCaptions.Clear()
+        ' A timer ticks inside the dialogs' modal loops and answers the open dialog on each tick
+        ' until it closes.
+        Dim oTimer As New Windows.Forms.Timer() With {.Interval = 100}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                        Dim sType As String = oForm.GetType().FullName
+                                        If sType.Contains("DialogForm") Then
+                                            Dim oAll As New List(Of Control)
+                                            Dim oWalk As Action(Of Control) = Nothing
+                                            oWalk = Sub(c)
+                                                        oAll.Add(c)
+                                                        For Each oChild As Control In c.Controls
+                                                            oWalk(oChild)
+                                                        Next
+                                                    End Sub
+                                            oWalk(oForm)
+                                            Dim oName As Control = oAll.OfType(Of Windows.Forms.ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                            Dim oOpen As Windows.Forms.Button = oAll.OfType(Of Windows.Forms.Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
+                                            If oName IsNot Nothing AndAlso oOpen IsNot Nothing Then
+                                                ' As a user would: go to the file's folder, then pick the file.
+                                                oName.Text = If(bPicked, IO.Path.GetFileName(sFile), IO.Path.GetDirectoryName(sFile))
+                                                bPicked = True
+                                                oOpen.PerformClick()
                                             End If
-                                        Next
-                                    End Sub
-        AddHandler Application.Idle, oIdle
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
         Try
             oDialog.SelectLicenseButton.PerformClick()
         Finally
-            RemoveHandler Application.Idle, oIdle
+            oTimer.Dispose()
         End Try
         Assert.True(bPicked, "the open dialog was not answered")
-        Return oCaptions
+        Return New List(Of String)(TestHost.colAnsweredCaptions)
     End Function
 
     Private Shared Function InstalledLicence() As Object

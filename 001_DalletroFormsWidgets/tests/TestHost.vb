@@ -6,6 +6,9 @@ Imports System.Windows.Forms
 Friend Module TestHost
     Private oAnswerer As System.Threading.Timer
 
+    ''' <summary>The captions of the message boxes answered, in order.</summary>
+    Friend ReadOnly colAnsweredCaptions As New List(Of String)
+
     ''' <summary>
     ''' Closes every message box that opens, as a user clicking No (or OK) would.
     ''' </summary>
@@ -14,7 +17,12 @@ Friend Module TestHost
         oAnswerer = New System.Threading.Timer(Sub()
                                   For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                       If oForm.GetType().FullName.Contains("MessageBox") Then
-                                          oForm.BeginInvoke(New MethodInvoker(Sub() oForm.DialogResult = DialogResult.No))
+                                          oForm.BeginInvoke(New MethodInvoker(Sub()
+                                                                                  If oForm.DialogResult = DialogResult.None Then
+                                                                                      colAnsweredCaptions.Add(oForm.Text)
+                                                                                      oForm.DialogResult = DialogResult.No
+                                                                                  End If
+                                                                              End Sub))
                                       End If
                                   Next
                               End Sub, Nothing, 200, 200)
