@@ -150,7 +150,7 @@ Public Class DesignTests
             Return GetItems(oValue)
         End Function
 
-        Public Function NewItemTypes() As Type()
+        Public Function OfferedItemTypes() As Type()
             Return CreateNewItemTypes()
         End Function
 
@@ -168,7 +168,7 @@ Public Class DesignTests
         Assert.IsType(Of GalleryItemsCollectionEditor)(oProperty.GetEditor(GetType(UITypeEditor)))
         Dim oEditor As New GalleryEditorProbe()
         Assert.Equal(New Object() {oButton, oHeading}, oEditor.Items(oGallery.Children))
-        Assert.Equal(New Type() {GetType(GalleryButton), GetType(MenuHeading)}, oEditor.NewItemTypes())
+        Assert.Equal(New Type() {GetType(GalleryButton), GetType(MenuHeading)}, oEditor.OfferedItemTypes())
         Dim oBar = oGallery.Children.OfType(Of GalleryVScrollBar)().Single()
         Assert.False(oEditor.CanRemove(oBar))
         Assert.True(oEditor.CanRemove(oButton))
