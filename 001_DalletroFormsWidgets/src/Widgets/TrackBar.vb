@@ -136,7 +136,7 @@ Namespace Widgets
         ''' <summary>
         ''' The 16 px step buttons sit at both ends, in the bar's own coordinates. Between them lies
         ''' the line, and on it the 9 px navigator centred at the value, both in the container's
-        ''' coordinates like oBounds. Example: bounds 0,0,140,18 and value 50 of 0..100 give the
+        ''' coordinates like oBounds. Example: bounds 0,0,140,18, no padding and value 50 of 0..100 give the
         ''' line 16..124 and the navigator at x 66.
         ''' </summary>
         Protected Overrides Sub InternalLayout(ByVal g As Graphics)
