@@ -229,8 +229,10 @@ Public Class RibbonTests
         LayOut(oGroup)
         Dim oButtons As WidgetBase() = oGroup.Children.ToArray()
         Assert.Equal(oGroup.GetPreferedSize(Nothing), oGroup.Size)
+        ' 20x20 buttons side by side inside the 1 px padding, as buttonGroup2 of the demo.
+        Assert.Equal(New Size(62, 22), oGroup.Size)
+        Assert.Equal(New Rectangle(41, 1, 20, 20), oButtons(2).Bounds)
         Assert.True(oButtons(1).Left >= oButtons(0).Bounds.Right AndAlso oButtons(2).Left >= oButtons(1).Bounds.Right)
-        Assert.True(oButtons(2).Bounds.Right <= oGroup.Width)
     End Sub
 
     <Fact>
@@ -266,6 +268,15 @@ Public Class RibbonTests
         Assert.Equal(oAt.Y - 40, oButtons(0).Top)
         oGallery.OnMouseWheel(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.None, 0, 10, 10, 120))
         Assert.Equal(oAt.Y, oButtons(0).Top)
+        ' The wheel goes on until the last row, at 120 to 178, fills the bottom of the 60 px view.
+        For i As Integer = 1 To 4
+            oGallery.OnMouseWheel(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.None, 0, 10, 10, -120))
+        Next
+        Assert.Equal(60, oButtons(8).Bounds.Bottom)
+        ' Rows wrap at the gallery's own right edge wherever it stands.
+        oGallery.SetBoundsCore(150, 0, 236, 60, Windows.Forms.BoundsSpecified.All)
+        LayOut(oGallery)
+        Assert.Equal(oAt.X, oButtons(3).Left)
     End Sub
 
     <Fact>
@@ -497,10 +508,10 @@ Public Class RibbonTests
         oGroup.Children.AddRange(New WidgetBase() {oFirst, oSecond})
         LayOut(oGroup)
         Assert.Equal(New Windows.Forms.Padding(2, 4, 2, 2), oGroup.DefaultMargin)
-        Assert.Equal(14, oFirst.Width)
-        Assert.Equal(14, oSecond.Width)
+        Assert.Equal(New Size(14, 14), oFirst.Size)
+        Assert.Equal(New Size(14, 14), oSecond.Size)
         Assert.Equal(oFirst.Bounds.Right, oSecond.Left)
-        Assert.Equal(oGroup.GetPreferedSize(Nothing).Width, oGroup.Width)
+        Assert.Equal(New Size(34, 22), oGroup.Size)
     End Sub
 
     <Fact>

@@ -152,6 +152,22 @@ Public Class WidgetsBTests
             oField.OnMouseMove(MouseAt(oRect.Right - 5, oRect.Top + 5))
             oField.OnKeyDown(Key(Keys.Back))
             Assert.Equal("", oField.Text)
+            ' Text set from code leaves no caret or selection past its end.
+            Type(oField, "hello world")
+            oField.OnKeyDown(Key(Keys.Home))
+            oField.OnKeyDown(Key(Keys.End Or Keys.Shift))
+            oField.Text = "hi"
+            Type(oField, "!")
+            Assert.Equal("hi!", oField.Text)
+            ' The designer's ForeColor = Color.Empty still draws the text in black.
+            oField.Text = "Widgets now"
+            oField.ForeColor = Color.Empty
+            Using oBitmap As New Bitmap(oField.Width, oField.Height), g As Graphics = Graphics.FromImage(oBitmap)
+                g.Clear(Color.White)
+                oField.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, oField.Width, oField.Height), ToolkitManager.GetInstance.Renderer))
+                Dim iColumns As Integer = Enumerable.Range(4, 40).Count(Function(x) Enumerable.Range(4, oField.Height - 8).Any(Function(y) oBitmap.GetPixel(x, y).GetBrightness() < 0.4))
+                Assert.True(iColumns > 5, iColumns.ToString())
+            End Using
         Finally
             CloseAll(oSurface)
         End Try
@@ -240,6 +256,17 @@ Public Class WidgetsBTests
         ' 36 px of the 72 px the thumb can travel is half of the range 0..30, on top of 11.
         Assert.Equal(11 + 15, oBar.Value)
         Assert.Equal(3, iChanged)
+        ' With Minimum 10, Maximum 60 and LargeChange 10, half the thumb's travel (96 - 19 px)
+        ' is halfway through 10..50.
+        oBar.Minimum = 10
+        oBar.Maximum = 60
+        oBar.Value = 10
+        LayOut(oBar)
+        iY = 10 + oBar.Children(2).Top + 5
+        oPanel.OnMouseDown(MouseAt(28, iY))
+        oPanel.OnMouseMove(MouseAt(28, iY + 38))
+        oPanel.OnMouseUp(MouseAt(28, iY + 38))
+        Assert.Equal(30, oBar.Value)
     End Sub
 
     <Fact>
@@ -325,6 +352,19 @@ Public Class WidgetsBTests
         oUpDown.OnLostFocus()
         Assert.Equal(New Decimal() {1, 2, 1, 0, 100}, oValues.ToArray())
         Assert.Equal("100", oUpDown.Text)
+        ' A value set from code, or pulled by Maximum or Minimum, is what the field shows, so the
+        ' next focus loss keeps it, even once the range is widened again.
+        oUpDown.Maximum = 90
+        oUpDown.Maximum = 100
+        oUpDown.OnLostFocus()
+        Assert.Equal(90D, oUpDown.Value)
+        oUpDown.Value = 2
+        oUpDown.OnLostFocus()
+        Assert.Equal(2D, oUpDown.Value)
+        oUpDown.Minimum = 3
+        oUpDown.Minimum = 0
+        oUpDown.OnLostFocus()
+        Assert.Equal(3D, oUpDown.Value)
     End Sub
 
     Private Class Person
@@ -354,6 +394,13 @@ Public Class WidgetsBTests
         oList.OnMouseWheel(New Windows.Forms.MouseEventArgs(MouseButtons.None, 0, 10, 10, -120))
         Click(oPanel, 10, 5)
         Assert.Equal(New Object() {21, 22, 21, 22}, oValues.ToArray())
+        ' With no ValueMember the selected value is the item itself.
+        Dim oColours As New ListBox() With {.DataSource = New List(Of String) From {"red", "green"}}
+        oPanel.Children.Add(oColours)
+        oColours.SetBounds(150, 0, 120, 56, BoundsSpecified.All)
+        LayOut(oColours)
+        Click(oPanel, 160, 18 + 5)
+        Assert.Equal("green", oColours.SelectedValue)
         oList.DrawMode = ListBoxDrawMode.OwnerDraw
         Dim oDrawn As New List(Of Object)
         AddHandler oList.DrawListItem, Sub(a) oDrawn.Add(a.Item)

@@ -552,8 +552,9 @@ Public Class ListBox
     Protected Function GetItemProperty(ByVal oItem As Object, ByVal sField As String) As Object
         ' The item itself is returned when the item is Nothing, the field is empty, or no property
         ' matches. The name match ignores case. When a CurrencyManager exists, its item properties
-        ' are used; otherwise the item's own properties are used.
-        If (oItem IsNot Nothing) AndAlso (sField.Length > 0) Then
+        ' are used; otherwise the item's own properties are used. Mono leaves an unset
+        ' BindingMemberInfo.BindingField Nothing where .NET Framework gives "".
+        If (oItem IsNot Nothing) AndAlso Not String.IsNullOrEmpty(sField) Then
             Dim oProperty As PropertyDescriptor
             If (oDataManager IsNot Nothing) Then
                 oProperty = oDataManager.GetItemProperties().Find(sField, True)

@@ -65,6 +65,7 @@ Public Class NumericUpDown
 							fMinimum & " and " & fMaximum)
 				End If
 				fValue = value
+				InitValue()
 				RaiseEvent ValueChanged(Me)
                 Invalidate()
 			End If
@@ -81,6 +82,7 @@ Public Class NumericUpDown
 			If fMinimum <> value Then
 				If fValue < value Then
 					fValue = value
+					InitValue()
 				End If
 
 				fMinimum = value
@@ -99,6 +101,7 @@ Public Class NumericUpDown
 			If fMaximum <> value Then
 				If fValue > value Then
 					fValue = value
+					InitValue()
 				End If
 
 				fMaximum = value

@@ -100,7 +100,10 @@ Namespace Widgets
             End Get
             Set(ByVal Value As String)
                 If Value <> oBuffer.AllText Then
+                    ' The selection is dropped and the caret goes to the end of the new text.
                     oBuffer.SetText(Value)
+                    oSelection.Lenght = 0
+                    oCaret.Position = oBuffer.Length
                     Invalidate()
                 End If
             End Set
@@ -288,7 +291,9 @@ Namespace Widgets
 
         Protected Overridable Sub DrawText(ByVal g As Graphics)
             ' Draw the text and highlighted text
-            Dim oForegroundColor As Color = CType(IIf(IsInheritedEnabled, Me.oForeColor, Color.Gray), System.Drawing.Color)
+            ' An unset ForeColor is drawn black: Windows GDI draws Color.Empty in the device
+            ' context's default black, Mono's TextRenderer draws it transparent.
+            Dim oForegroundColor As Color = CType(IIf(IsInheritedEnabled, IIf(Me.oForeColor.IsEmpty, Color.Black, Me.oForeColor), Color.Gray), System.Drawing.Color)
             Dim iSelectionWidth As Integer
             Dim oLocation As Point = New Point(oBoundsWithoutMargins.Location)
             oLocation.Y += 2

@@ -9,8 +9,8 @@ Namespace Widgets
     Public Class ToolBar
         Inherits StackLayoutContainer
         ''' <summary>
-        ''' iButtonHeight alone sets the preferred height. A positive iImposedWidth gives every
-        ''' child that width instead of its preferred width.
+        ''' iButtonHeight, the tallest child's preferred height, alone sets the preferred height. A
+        ''' positive iImposedWidth gives every child that width instead of its preferred width.
         ''' </summary>
         Protected iButtonHeight As Integer
         Protected iImposedWidth As Integer
@@ -64,6 +64,7 @@ Namespace Widgets
                 Return New Size(20, 20)
             End If
 
+            iButtonHeight = 0
             Select Case oLayoutType
                 Case StackLayoutType.HorizontalLtoR
                     For Each oWidget As WidgetBase In oChildren
@@ -74,6 +75,7 @@ Namespace Widgets
                             Else
                                 oItemSize = oWidget.GetPreferedSize(g)
                             End If
+                            iButtonHeight = Math.Max(iButtonHeight, oItemSize.Height)
                             ' The trailing spacing is counted too. Two 30px buttons with spacing 2
                             ' give 64 before padding and margin are added.
                             oResult.Width += oItemSize.Width + iItemSpacing

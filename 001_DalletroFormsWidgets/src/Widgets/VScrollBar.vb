@@ -52,9 +52,10 @@ Namespace Widgets
                     End If
                     ' Maps the thumb top to a value, taking the first arrow's height as its
                     ' bottom, so the arrow is assumed to start at y 0. Example: arrow 17, track
-                    ' 96, thumb 16, GetRealMax 80 and thumb top 57 give (57-17)*80/(96-16) = 40.
+                    ' 96, thumb 16, Minimum 0, GetRealMax 80 and thumb top 57 give
+                    ' (57-17)*80/(96-16) = 40.
                     ' The setter is skipped when the value is unchanged.
-                    Dim iValue As Integer = CInt((((Me.oThumb.Top - Me.oFirstArrow.Height)) * (Me.GetRealMax) / (Me.GetInterHeight() - Me.oThumb.Height)))
+                    Dim iValue As Integer = iMinimum + CInt((((Me.oThumb.Top - Me.oFirstArrow.Height)) * (Me.GetRealMax - iMinimum) / (Me.GetInterHeight() - Me.oThumb.Height)))
                     If iValue <> Me.iValue Then
                         Value = iValue
                     End If
@@ -71,7 +72,7 @@ Namespace Widgets
                     Else
                         Me.oThumb.Top += oVector.Y
                     End If
-                    Dim iValue As Integer = CInt((((Me.oThumb.Top - Me.oFirstArrow.Height)) * (Me.GetRealMax()) / (Me.GetInterHeight() - Me.oThumb.Height)))
+                    Dim iValue As Integer = iMinimum + CInt((((Me.oThumb.Top - Me.oFirstArrow.Height)) * (Me.GetRealMax() - iMinimum) / (Me.GetInterHeight() - Me.oThumb.Height)))
                     If iValue <> Me.iValue Then
                         Value = iValue
                     End If

@@ -161,10 +161,10 @@ Namespace Widgets.Ribbon
                         x.SetBoundsCore(oPadding.Left + oMargin.Left, iYOffset, oBoundsWithoutPadding.Width, 17, BoundsSpecified.All)
                         iYOffset += 17
                     Else
-                        ' A button wraps when it would pass the right content edge. For a 236 px
-                        ' gallery at x 0 with 70 px buttons, rows hold buttons at 2, 72 and 142,
-                        ' and the fourth wraps.
-                        If iXOffset + oButtonSize.Width > oBoundsWithoutPadding.Right Then
+                        ' A button wraps when it would pass the right content edge, taken in the
+                        ' gallery's own coordinates. For a 236 px gallery with 70 px buttons, rows
+                        ' hold buttons at 2, 72 and 142, and the fourth wraps.
+                        If iXOffset + oButtonSize.Width > oBoundsWithoutPadding.Right - oBounds.Left Then
                             iXOffset = oPadding.Left + oMargin.Left
                             iYOffset += Me.oButtonSize.Height + 1
                         End If
@@ -174,8 +174,8 @@ Namespace Widgets.Ribbon
                     iFullHeight = x.Bounds.Top + x.Bounds.Height
                 End If
             Next
-            ' The scroll maximum is the running y offset, which is the top of the last button row.
-            Me.SetVScroll(iYOffset)
+            ' The scroll maximum is the full content height, down to the bottom of the last row.
+            Me.SetVScroll(iFullHeight)
 
             ' The scroll bar is pinned to the right edge at the system scroll bar width and covers
             ' all but the last pixel of height.
