@@ -186,7 +186,6 @@ Public Class NumericUpDown
 
 		If fNewValue <> fValue Then
 			Me.Value = fNewValue
-			InitValue()
 			Me.Invalidate()
 		End If
 	End Sub
