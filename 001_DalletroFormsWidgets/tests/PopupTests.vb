@@ -132,19 +132,14 @@ Public Class PopupTests
 
     <Fact>
     Public Sub E4_MenuItemDrawsIconCheckAndArrowAndItsClickClosesPopups()
-        Dim oIcon As New Bitmap(16, 16)
-        Using g As Graphics = Graphics.FromImage(oIcon)
-            g.Clear(Color.Red)
-        End Using
+        Dim oIcon As Bitmap = SolidImage(16, 16, Color.Red)
         Dim oItem As New Widgets.MenuItem("Bold") With {.Font = Windows.Forms.Control.DefaultFont, .Image = oIcon, .Checked = True}
         Dim iPlainWidth As Integer = oItem.GetPreferedSize(Nothing).Width
         oItem.DropDown = New Popup()
         Assert.Equal(iPlainWidth + 12, oItem.GetPreferedSize(Nothing).Width)
         oItem.SetBounds(0, 0, 150, 22, Windows.Forms.BoundsSpecified.All)
         Assert.Equal(New Rectangle(1, 1, 20, 20), oItem.CheckBounds)
-        Using oBitmap As New Bitmap(150, 22), g As Graphics = Graphics.FromImage(oBitmap)
-            g.Clear(Color.White)
-            oItem.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 150, 22), ToolkitManager.GetInstance.Renderer))
+        Using oBitmap As Bitmap = PaintOn(oItem, 150, 22, KnownColor.White)
             Assert.Equal(Color.Red.ToArgb(), oBitmap.GetPixel(10, 10).ToArgb())
             Assert.Equal(Color.FromArgb(255, 227, 149).ToArgb(), oBitmap.GetPixel(19, 12).ToArgb())
             Assert.True(oBitmap.GetPixel(140, 11).GetBrightness() < 0.5F)
@@ -324,9 +319,7 @@ Public Class PopupTests
         Pump(400)
         Assert.True(oFade.HasFinished)
         Assert.Equal(255, oFade.HotTransparency)
-        Using oBitmap As New Bitmap(60, 22), g As Graphics = Graphics.FromImage(oBitmap)
-            oButton.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 60, 22), ToolkitManager.GetInstance.Renderer))
-        End Using
+        PaintOn(oButton, 60, 22).Dispose()
         Assert.Null(oButton.CurrentAnimation)
         oButton.OnMouseLeave()
         oFade = oButton.CurrentAnimation

@@ -166,10 +166,7 @@ Public Class RendererTests
         Assert.Equal(Windows.Forms.TextFormatFlags.HorizontalCenter Or Windows.Forms.TextFormatFlags.VerticalCenter, DrawingHelpers.ContentAlignment2TextFormatFlag(ContentAlignment.MiddleCenter))
         Assert.Equal(Windows.Forms.TextFormatFlags.Bottom Or Windows.Forms.TextFormatFlags.Right, DrawingHelpers.ContentAlignment2TextFormatFlag(ContentAlignment.BottomRight))
 
-        Using oRed As New Bitmap(4, 4)
-            Using g As Graphics = Graphics.FromImage(oRed)
-                g.Clear(Color.Red)
-            End Using
+        Using oRed As Bitmap = SolidImage(4, 4, Color.Red)
             Using oBitmap As New Bitmap(20, 20), g As Graphics = Graphics.FromImage(oBitmap)
                 DrawingHelpers.DrawImage(g, oRed, New Rectangle(0, 0, 20, 20), ContentAlignment.BottomRight, True)
                 Assert.Equal(Color.Red.ToArgb(), oBitmap.GetPixel(18, 18).ToArgb())

@@ -215,9 +215,7 @@ Public Class RibbonTests
         oButton.SetBoundsCore(0, 0, 38, 62, Windows.Forms.BoundsSpecified.All)
         Dim oInner As Rectangle = oButton.BoundsWithoutPadding
         Dim oAt As Point = If(eRelation = Windows.Forms.TextImageRelation.ImageAboveText, New Point(oInner.Left + oInner.Width \ 2, oInner.Bottom - 6), New Point(oButton.BoundsWithoutMargin.Right - 6, oInner.Top + oInner.Height \ 2))
-        Using oBitmap As New Bitmap(38, 62), g As Graphics = Graphics.FromImage(oBitmap)
-            g.Clear(Color.White)
-            oButton.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 38, 62), ToolkitManager.GetInstance().Renderer))
+        Using oBitmap As Bitmap = PaintOn(oButton, 38, 62, KnownColor.White)
             Return oBitmap.GetPixel(oAt.X, oAt.Y)
         End Using
     End Function
@@ -575,9 +573,7 @@ Public Class RibbonTests
         Assert.Equal(New Rectangle(oCombo.Width - oCombo.Margin.Right - 15, oCombo.Margin.Top, 15, oCombo.Height - oCombo.Margin.Vertical), oArrow.Bounds)
         Assert.Equal(12, oCombo.Items.Count)
         ' The ribbon arrow is a bare small glyph: no border, no background while the combo is cold.
-        Using oBitmap As New Bitmap(oCombo.Width, oCombo.Height), g As Graphics = Graphics.FromImage(oBitmap)
-            g.Clear(Color.White)
-            oArrow.OnPaint(New PaintWidgetArgs(g, New Rectangle(Point.Empty, oBitmap.Size), ToolkitManager.GetInstance.Renderer))
+        Using oBitmap As Bitmap = PaintOn(oArrow, oCombo.Width, oCombo.Height, KnownColor.White)
             Assert.Equal(Color.White.ToArgb(), oBitmap.GetPixel(oArrow.Left, oArrow.Top).ToArgb())
             Assert.Contains(Enumerable.Range(0, oArrow.Width * oArrow.Height).Select(Function(i) oBitmap.GetPixel(oArrow.Left + i Mod oArrow.Width, oArrow.Top + i \ oArrow.Width)), Function(c) c.ToArgb() <> Color.White.ToArgb())
         End Using

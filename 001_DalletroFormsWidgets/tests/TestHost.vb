@@ -53,6 +53,23 @@ Friend Module TestHost
         End Using
     End Sub
 
+    ''' <summary>Paints a widget on a bitmap of one colour as the surface's paint would.</summary>
+    Friend Function PaintOn(ByVal oWidget As WidgetBase, ByVal iWidth As Integer, ByVal iHeight As Integer, Optional ByVal eBack As KnownColor = KnownColor.Magenta) As Bitmap
+        Dim oBitmap As Bitmap = SolidImage(iWidth, iHeight, Color.FromKnownColor(eBack))
+        Using g As Graphics = Graphics.FromImage(oBitmap)
+            oWidget.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, iWidth, iHeight), ToolkitManager.GetInstance().Renderer))
+        End Using
+        Return oBitmap
+    End Function
+
+    Friend Function SolidImage(ByVal iWidth As Integer, ByVal iHeight As Integer, ByVal oColor As Color) As Bitmap
+        Dim oBitmap As New Bitmap(iWidth, iHeight)
+        Using g As Graphics = Graphics.FromImage(oBitmap)
+            g.Clear(oColor)
+        End Using
+        Return oBitmap
+    End Function
+
     Friend Function MouseAt(ByVal x As Integer, ByVal y As Integer, Optional ByVal eButton As MouseButtons = MouseButtons.Left) As MouseEventArgs
         Return New MouseEventArgs(eButton, 1, x, y, 0)
     End Function

@@ -12,16 +12,6 @@ Imports Padding = System.Windows.Forms.Padding
 Public Class WidgetsATests
     Private Shared ReadOnly oTextFont As New Font(FontFamily.GenericSansSerif, 9)
 
-    ''' <summary>Paints a widget on a white bitmap as the surface's paint would.</summary>
-    Private Shared Function PaintOn(ByVal oWidget As WidgetBase, ByVal iWidth As Integer, ByVal iHeight As Integer) As Bitmap
-        Dim oBitmap As New Bitmap(iWidth, iHeight)
-        Using g As Graphics = Graphics.FromImage(oBitmap)
-            g.Clear(Color.Magenta)
-            oWidget.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, iWidth, iHeight), ToolkitManager.GetInstance().Renderer))
-        End Using
-        Return oBitmap
-    End Function
-
     Private Shared Function CountPixels(ByVal oBitmap As Bitmap, ByVal oArea As Rectangle, ByVal fTest As Func(Of Color, Boolean)) As Integer
         Dim iCount As Integer = 0
         For x As Integer = oArea.Left To oArea.Right - 1
@@ -306,10 +296,7 @@ Public Class WidgetsATests
 
     <Fact>
     Public Sub B15_PictureBoxDrawsItsImageAtNaturalSize()
-        Dim oImage As New Bitmap(20, 10)
-        Using g As Graphics = Graphics.FromImage(oImage)
-            g.Clear(Color.Red)
-        End Using
+        Dim oImage As Bitmap = SolidImage(20, 10, Color.Red)
         Dim oPicture As New PictureBox() With {.Image = oImage, .ShowBorder = False}
         Dim oMain As Panel = NewPanel(200, 100, oPicture)
         oPicture.SetBounds(10, 10, 100, 80, Windows.Forms.BoundsSpecified.All)
@@ -321,10 +308,7 @@ Public Class WidgetsATests
 
     <Fact>
     Public Sub B16_LabelLaysOutTextAndImage()
-        Dim oImage As New Bitmap(16, 16)
-        Using g As Graphics = Graphics.FromImage(oImage)
-            g.Clear(Color.Red)
-        End Using
+        Dim oImage As Bitmap = SolidImage(16, 16, Color.Red)
         Dim oLabel As New Label() With {.Text = "Name", .Image = oImage, .Padding = New Padding(2)}
         Dim oMain As Panel = NewPanel(200, 100, oLabel)
         oLabel.Location = New Point(10, 20)
@@ -485,10 +469,7 @@ Public Class WidgetsATests
 
     <Fact>
     Public Sub LabelSharesItsAreaByTextImageRelation()
-        Dim oImage As New Bitmap(10, 10)
-        Using g As Graphics = Graphics.FromImage(oImage)
-            g.Clear(Color.Red)
-        End Using
+        Dim oImage As Bitmap = SolidImage(10, 10, Color.Red)
         Dim oLabel As New Label() With {.Text = "Text", .Image = oImage, .AutoSize = False}
         Dim oMain As Panel = NewPanel(200, 100, oLabel)
         oLabel.SetBounds(0, 0, 100, 50, Windows.Forms.BoundsSpecified.All)

@@ -54,8 +54,7 @@ Public Class WidgetsBTests
         Dim oBar As New ProgressBar() With {.Font = SystemFonts.DefaultFont}
         oBar.SetBounds(0, 0, 100, 16, BoundsSpecified.All)
         oBar.Value = 25
-        Using oBitmap As New Bitmap(100, 16), g As Graphics = Graphics.FromImage(oBitmap)
-            oBar.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 100, 16), ToolkitManager.GetInstance.Renderer))
+        Using oBitmap As Bitmap = PaintOn(oBar, 100, 16)
             Dim oFilled As Color = oBitmap.GetPixel(10, 3), oEmpty As Color = oBitmap.GetPixel(90, 3)
             Assert.True(oFilled.G > oFilled.B, oFilled.ToString())
             Assert.True(oEmpty.B > oEmpty.G, oEmpty.ToString())
@@ -162,9 +161,7 @@ Public Class WidgetsBTests
             ' The designer's ForeColor = Color.Empty still draws the text in black.
             oField.Text = "Widgets now"
             oField.ForeColor = Color.Empty
-            Using oBitmap As New Bitmap(oField.Width, oField.Height), g As Graphics = Graphics.FromImage(oBitmap)
-                g.Clear(Color.White)
-                oField.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, oField.Width, oField.Height), ToolkitManager.GetInstance.Renderer))
+            Using oBitmap As Bitmap = PaintOn(oField, oField.Width, oField.Height, KnownColor.White)
                 Dim iColumns As Integer = Enumerable.Range(4, 40).Count(Function(x) Enumerable.Range(4, oField.Height - 8).Any(Function(y) oBitmap.GetPixel(x, y).GetBrightness() < 0.4))
                 Assert.True(iColumns > 5, iColumns.ToString())
             End Using
@@ -299,9 +296,7 @@ Public Class WidgetsBTests
     Public Sub B25_GlyphButtonDrawsGlyphRepeatButtonClicks()
         Dim oGlyph As New GlyphButton(GlyphButtonType.DownArrow)
         oGlyph.SetBounds(0, 0, 20, 20, BoundsSpecified.All)
-        Using oBitmap As New Bitmap(20, 20), g As Graphics = Graphics.FromImage(oBitmap)
-            g.Clear(Color.White)
-            oGlyph.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 20, 20), ToolkitManager.GetInstance.Renderer))
+        Using oBitmap As Bitmap = PaintOn(oGlyph, 20, 20, KnownColor.White)
             Dim oCentre As Color = oBitmap.GetPixel(10, 9)
             Assert.True(oCentre.GetBrightness() < 0.6, oCentre.ToString())
         End Using
@@ -505,8 +500,7 @@ Public Class WidgetsBTests
         AddHandler oSwitcher.ActivePageChanged, Sub(o, n) oChanges.AddRange(New TabPage() {o, n})
         LayOut(oSwitcher)
         oSwitcher.ActivatePage(1)
-        Using oBitmap As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(oBitmap)
-            oSwitcher.OnPaint(New PaintWidgetArgs(g, New Rectangle(0, 0, 40, 30), ToolkitManager.GetInstance.Renderer))
+        Using oBitmap As Bitmap = PaintOn(oSwitcher, 40, 30)
             Assert.Equal(Color.Blue.ToArgb(), oBitmap.GetPixel(20, 15).ToArgb())
         End Using
         Assert.Equal(New TabPage() {oOne, oTwo}, oChanges.ToArray())
