@@ -2,7 +2,6 @@ using Dalletro.Forms.Widgets;
 using Dalletro.Forms.Widgets.Widgets;
 using System.Windows.Forms;
 using System.Drawing;
-using Button = Dalletro.Forms.Widgets.Widgets.Button;
 namespace CSharpWidgetsUIDemo
 {
 	public partial class FormMain :
@@ -12,9 +11,9 @@ namespace CSharpWidgetsUIDemo
 		private HostSurface hostSurface1;
 		private GradientPanel gradientPanel1;
 		private InfoPanel infoPanel1;
-		private Button button_ribbon;
-		private Button button_widgets;
-		private Button button_exit;
+		private Dalletro.Forms.Widgets.Widgets.Button button_ribbon;
+		private Dalletro.Forms.Widgets.Widgets.Button button_widgets;
+		private Dalletro.Forms.Widgets.Widgets.Button button_exit;
 		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>
