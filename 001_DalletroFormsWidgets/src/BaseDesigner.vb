@@ -3,7 +3,7 @@ Imports System.Windows.Forms.Design.Behavior
 Imports Dalletro.Forms.Widgets.Widgets
 Imports Dalletro.Forms.Widgets.Design
 
-Friend NotInheritable Class LeafWidgetDesigner2
+Friend NotInheritable Class WidthSizeableLeafWidgetDesigner
     Inherits ContainerWidgetDesigner
 
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports Dalletro.Forms.Widgets.Widgets.Ribbon
 
-Friend NotInheritable Class StatusBarButtonGroupDesigner : Inherits ToolBarDesigner2
+Friend NotInheritable Class StatusBarButtonGroupDesigner : Inherits MovableToolBarDesigner
 
     Public Overrides ReadOnly Property ProposedChildTypes() As System.Type()
         Get

@@ -6,7 +6,7 @@ Imports System.Windows.Forms.Design
 Imports Dalletro.Forms.Widgets.Widgets
 Imports Dalletro.Forms.Widgets.Widgets.Ribbon
 
-Friend NotInheritable Class StatusBarDesigner : Inherits ToolBarDesigner2
+Friend NotInheritable Class StatusBarDesigner : Inherits MovableToolBarDesigner
 
     Dim arrowNext, arrowPrev As Rectangle
 

@@ -4,7 +4,7 @@ Imports Dalletro.Forms.Widgets.Layout
 Imports Dalletro.Forms.Common
 
 Namespace Widgets
-    <Designer(GetType(ToolBarDesigner2))> _
+    <Designer(GetType(MovableToolBarDesigner))> _
     <ToolboxBitmap(GetType(ToolboxImages), "ToolBar-icon.png"), Widget(True)> _
     Public Class ToolBar
         Inherits StackLayoutContainer

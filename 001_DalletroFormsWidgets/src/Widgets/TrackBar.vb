@@ -6,7 +6,7 @@ Namespace Widgets
     ''' Slider with a minus button, a plus button and a draggable navigator. The designer lists it
     ''' as a toolbox widget, and ValueChanged is its default event.
     ''' </summary>
-    <Widget(True), ToolboxBitmap(GetType(TrackBar), "trackbar.png"), System.ComponentModel.Designer(GetType(LeafWidgetDesigner2)), System.ComponentModel.DefaultEvent("ValueChanged")> _
+    <Widget(True), ToolboxBitmap(GetType(TrackBar), "trackbar.png"), System.ComponentModel.Designer(GetType(WidthSizeableLeafWidgetDesigner)), System.ComponentModel.DefaultEvent("ValueChanged")> _
     Public Class TrackBar
         Inherits ContainerBase
 

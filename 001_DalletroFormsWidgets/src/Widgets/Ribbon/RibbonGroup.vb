@@ -306,7 +306,7 @@ Namespace Widgets.Ribbon
         End Property
     End Class
 
-    <System.ComponentModel.Designer(GetType(RibbonDesigner2))> _
+    <System.ComponentModel.Designer(GetType(RibbonGroupContainerDesigner))> _
     Public Class RibbonGroupContainer
         Inherits ScrollableStackLayoutContainer
         Implements ITabPage

@@ -4,7 +4,7 @@ Imports Dalletro.Forms.Widgets.Widgets.Ribbon
 ''' <summary>
 ''' Accepts only RibbonGroup children, and the ribbon itself can be neither dragged nor moved.
 ''' </summary>
-Friend NotInheritable Class RibbonDesigner2 : Inherits StackLayoutDesigner
+Friend NotInheritable Class RibbonGroupContainerDesigner : Inherits StackLayoutDesigner
 
     Public Overrides ReadOnly Property ProposedChildTypes() As System.Type()
         Get

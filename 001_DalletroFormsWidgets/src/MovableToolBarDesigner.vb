@@ -8,7 +8,7 @@ Imports Dalletro.Forms.Widgets.Widgets
 ''' <summary>
 ''' Not sealed: the status bar designers derive from it and replace ProposedChildTypes.
 ''' </summary>
-Friend Class ToolBarDesigner2 : Inherits StackLayoutDesigner
+Friend Class MovableToolBarDesigner : Inherits StackLayoutDesigner
 
     Public Overrides ReadOnly Property ProposedChildTypes() As System.Type()
         Get
