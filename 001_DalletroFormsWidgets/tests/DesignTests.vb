@@ -58,7 +58,7 @@ Public Class DesignTests
     End Function
 
     <Fact>
-    Public Sub H7_SelectParentVerbThroughMenuCommandService()
+    Public Sub SelectParentVerbThroughMenuCommandService()
         Dim oHost = NewHost()
         Dim oPanel = Create(Of Panel)(oHost), oButton = Create(Of Button)(oHost)
         oPanel.Children.Add(oButton)
@@ -70,7 +70,7 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub H11_StackLayoutDropReordersChildren()
+    Public Sub StackLayoutDropReordersChildren()
         Dim oHost = NewHost()
         Dim oStack = Create(Of StackLayoutContainer)(oHost)
         Dim oA = Create(Of Label)(oHost), oB = Create(Of Label)(oHost), oC = Create(Of Label)(oHost)
@@ -86,7 +86,7 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub H12_SelectedWidgetGetsDottedOutline()
+    Public Sub SelectedWidgetGetsDottedOutline()
         Dim oHost = NewHost()
         Dim oLabel = Create(Of Label)(oHost)
         oLabel.AutoSize = False
@@ -104,7 +104,7 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub H23_TooltipEditorReturnsEditedItem()
+    Public Sub TooltipEditorReturnsEditedItem()
         Dim oItem As New SuperToolTipItem("Save", "Saves the file", Nothing, Nothing)
         Dim oEditor = CType(TypeDescriptor.GetEditor(oItem, GetType(UITypeEditor)), UITypeEditor)
         Assert.Equal(UITypeEditorEditStyle.Modal, oEditor.GetEditStyle(Nothing))
@@ -127,7 +127,7 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub H24_ConverterWritesTextAndConstructorCall()
+    Public Sub ConverterWritesTextAndConstructorCall()
         Dim oItem As New SuperToolTipItem("Save", "Saves the file", "Press F1", Nothing)
         Dim oConverter = TypeDescriptor.GetConverter(oItem)
         Assert.Equal("Save; Saves the file", oConverter.ConvertTo(oItem, GetType(String)))
@@ -160,7 +160,7 @@ Public Class DesignTests
     End Class
 
     <Fact>
-    Public Sub H21_GalleryItemsEditorHidesAndKeepsTheScrollBar()
+    Public Sub GalleryItemsEditorHidesAndKeepsTheScrollBar()
         Dim oGallery As New Gallery()
         Dim oButton As New GalleryButton(), oHeading As New MenuHeading()
         oGallery.Children.AddRange(New WidgetBase() {oButton, oHeading})
@@ -175,7 +175,7 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub H25_DataMemberAndMultilineTextEditors()
+    Public Sub DataMemberAndMultilineTextEditors()
         Dim oEditors = {TypeDescriptor.GetProperties(GetType(ListBox))("DisplayMember").GetEditor(GetType(UITypeEditor)),
                         TypeDescriptor.GetProperties(GetType(RibbonButton))("Text").GetEditor(GetType(UITypeEditor))}
         Assert.Equal({"DataMemberFieldEditor", "MultilineStringEditor"}, oEditors.Select(Function(o) If(o Is Nothing, "none", o.GetType().Name)))

@@ -77,7 +77,7 @@ Public Class FormTests
     End Function
 
     <Fact>
-    Public Sub D1_SkinnedFrameGivesWholeWindowToClientWithRoundedRegion()
+    Public Sub SkinnedFrameGivesWholeWindowToClientWithRoundedRegion()
         Dim oForm As SkinnedForm = NewShownForm()
         Try
             Assert.Equal(oForm.Size, oForm.ClientSize)
@@ -97,7 +97,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D2_TitleShowsTextExtendedTextAndIcon()
+    Public Sub TitleShowsTextExtendedTextAndIcon()
         Dim oForm As SkinnedForm = NewShownForm()
         Try
             ' The default ExtendedText is a hidden string: empty here.
@@ -123,7 +123,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D3_CaptionButtonsMinimizeRestoreMaximizeAndClose()
+    Public Sub CaptionButtonsMinimizeRestoreMaximizeAndClose()
         Dim oForm As SkinnedForm = NewShownForm()
         Dim bClosed As Boolean
         AddHandler oForm.FormClosed, Sub() bClosed = True
@@ -144,7 +144,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D4_HitTestsMoveResizeAndSystemMenu()
+    Public Sub HitTestsMoveResizeAndSystemMenu()
         Dim oForm As SkinnedForm = NewShownForm()
         Try
             Assert.Equal(Win32.HTCAPTION, HitTest(oForm, 200, 12))
@@ -161,7 +161,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D5_ActivationRepaintsTitleInActiveColours()
+    Public Sub ActivationRepaintsTitleInActiveColours()
         Dim oForm As SkinnedForm = NewShownForm()
         Try
             Dim oTable As New O2k7blueColorTable()
@@ -181,7 +181,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D6_NonClientSizeFromWindowPosOrProposedRect()
+    Public Sub NonClientSizeFromWindowPosOrProposedRect()
         Dim oForm As SkinnedForm = NewShownForm()
         Try
             Dim oParams As New Win32.NCCALCSIZE_PARAMS()
@@ -224,7 +224,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D7_UseSkinOffKeepsSystemFrame()
+    Public Sub UseSkinOffKeepsSystemFrame()
         Dim oForm As SkinnedForm = NewShownForm(Sub(f) f.UseSkin = False)
         Try
             Assert.Null(oForm.Region)
@@ -243,7 +243,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D8_IntegrateRibbonLeavesTitleToRibbon()
+    Public Sub IntegrateRibbonLeavesTitleToRibbon()
         Dim oRibbon As New Ribbon.Ribbon()
         Dim oForm As SkinnedForm = NewShownForm(Sub(f) f.IntegrateRibbon = oRibbon)
         Try
@@ -264,7 +264,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub D9_IntegrateStatusBarKeepsGripResize()
+    Public Sub IntegrateStatusBarKeepsGripResize()
         Dim oForm As SkinnedForm = NewShownForm()
         Try
             Dim oBefore As Rectangle = oForm.DisplayRectangle

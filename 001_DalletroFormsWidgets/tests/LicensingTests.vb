@@ -73,7 +73,7 @@ Public Class LicensingTests
     End Function
 
     <Fact>
-    Public Sub G1_EverySurfaceHoldsTheProductLicenceFromTheProvider()
+    Public Sub EverySurfaceHoldsTheProductLicenceFromTheProvider()
         Dim oFirst As HostSurface = TestHost.NewSurface(New GradientPanel())
         Dim oSecond As New HostSurface()
         Assert.Same(ProductLicense.GetInstance(), LicenceOf(oFirst))
@@ -83,7 +83,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub G2_WithoutAVerifiedKeyTheExpiredTrialDecides()
+    Public Sub WithoutAVerifiedKeyTheExpiredTrialDecides()
         TestHost.NewSurface(New GradientPanel()).FindForm().Dispose()
         Dim oLicence As ProductLicense = ProductLicense.GetInstance()
         Assert.False(oLicence.VerifySignature())
@@ -92,7 +92,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub G3_ExpiredTrialIgnoresMouseDownMoveUpAndDrawsTheBanner()
+    Public Sub ExpiredTrialIgnoresMouseDownMoveUpAndDrawsTheBanner()
         Dim oPanel As New GradientPanel()
         Dim oSurface As HostSurface = TestHost.NewSurface(oPanel)
         Dim oSeen As New List(Of String)
@@ -113,7 +113,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub G3_ExpiredTrialStillSendsKeysToTheFocusedWidget()
+    Public Sub ExpiredTrialStillSendsKeysToTheFocusedWidget()
         Dim oPanel As New GradientPanel()
         Dim oSurface As HostSurface = TestHost.NewSurface(oPanel)
         Dim oKeys As New List(Of Keys)
@@ -129,7 +129,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub G4_DesignTimeRegistryLicenceIsUnreadableWithoutItsHiddenKey()
+    Public Sub DesignTimeRegistryLicenceIsUnreadableWithoutItsHiddenKey()
         ' The registry key and value names are hidden strings, so nothing is read back and nothing
         ' verifies; the install dialog that the prompt's Yes would open is shown with its images.
         TestHost.AnswerPromptsNo()
@@ -147,7 +147,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub G5_UnverifiedLicenceFileIsRefusedAndNothingIsInstalled()
+    Public Sub UnverifiedLicenceFileIsRefusedAndNothingIsInstalled()
         TestHost.AnswerPromptsNo()
         Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "unsigned-" & Guid.NewGuid().ToString("N") & ".lic")
         IO.File.WriteAllText(sFile, sUnsignedLicence)

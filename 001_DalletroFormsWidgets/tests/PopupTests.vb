@@ -7,7 +7,7 @@ Imports Dalletro.Forms.Common
 Imports Dalletro.Forms.Widgets.Widgets.Ribbon
 
 ''' <summary>
-''' Popups, menus, tooltips, key tips and animations (jobs E1-E18). Popups are real top-level
+''' Popups, menus, tooltips, key tips and animations. Popups are real top-level
 ''' windows under Xvfb; what needs a nested widget's BoundsInSurface (a hidden string) is followed
 ''' up to that call.
 ''' </summary>
@@ -66,7 +66,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E1_ShowPopupIsTopLevelWithoutFocus()
+    Public Sub ShowPopupIsTopLevelWithoutFocus()
         Dim oPopup As New Popup()
         Dim oEvents As New List(Of String)
         AddHandler oPopup.Opening, Sub() oEvents.Add("Opening")
@@ -89,7 +89,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E2_PopupsCloseOnOutsideClickEscapeAndDeactivation()
+    Public Sub PopupsCloseOnOutsideClickEscapeAndDeactivation()
         Dim oMenu As Popup = ShownPopup(New Point(400, 300))
         Dim oSubMenu As Popup = ShownPopup(New Point(500, 300))
         Cursor.Position = New Point(405, 305)
@@ -106,7 +106,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E3_PopupKeyboardMovesEntersAndLeaves()
+    Public Sub PopupKeyboardMovesEntersAndLeaves()
         Dim oOpen As New Widgets.MenuItem("Open"), oSave As New Widgets.MenuItem("Save"), oRecent As New Widgets.MenuItem("Recent")
         Dim oRecentMenu As New Popup()
         oRecent.DropDown = oRecentMenu
@@ -131,7 +131,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E4_MenuItemDrawsIconCheckAndArrowAndItsClickClosesPopups()
+    Public Sub MenuItemDrawsIconCheckAndArrowAndItsClickClosesPopups()
         Dim oIcon As Bitmap = SolidImage(16, 16, Color.Red)
         Dim oItem As New Widgets.MenuItem("Bold") With {.Font = Windows.Forms.Control.DefaultFont, .Image = oIcon, .Checked = True}
         Dim iPlainWidth As Integer = oItem.GetPreferedSize(Nothing).Width
@@ -158,7 +158,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E5_SubmenuOpensAfterHoverDelay()
+    Public Sub SubmenuOpensAfterHoverDelay()
         Dim oSibling As Popup = ShownPopup(New Point(600, 300))
         Dim oRecent As New Widgets.MenuItem("Recent") With {.DropDown = New Popup()}
         Dim oMenu As Popup = Menu(oRecent)
@@ -184,7 +184,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E6_RibbonActionMenuItemFollowsTheRibbon()
+    Public Sub RibbonActionMenuItemFollowsTheRibbon()
         Dim oRibbon As New Ribbon() With {.Qat = New QAT(), .PageSwitcher = New RibbonPageSwitcher()}
         Dim oMinimize As New RibbonActionMenuItem() With {.Text = "Minimize", .Action = RibbonMenuItemAction.MinimizeRibbon, .Ribbon = oRibbon}
         Dim oBelow As New RibbonActionMenuItem() With {.Text = "Below", .Action = RibbonMenuItemAction.ShowBelow, .Ribbon = oRibbon}
@@ -203,7 +203,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E7_HeadingAndSeparatorStackButTakeNoSelection()
+    Public Sub HeadingAndSeparatorStackButTakeNoSelection()
         Dim oHeading As New MenuHeading() With {.Text = "Recent"}
         Dim oFirst As New Widgets.MenuItem("One"), oSecond As New Widgets.MenuItem("Two")
         Dim oSeparator As New MenuSeparator()
@@ -217,7 +217,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E8_ContextMenuShowsAtTheCursor()
+    Public Sub ContextMenuShowsAtTheCursor()
         Dim oButton As New Button() With {.ContextMenu = New ContextMenu()}
         Cursor.Position = New Point(250, 260)
         oButton.ContextMenu.ShowPopup(Cursor.Position, IntPtr.Zero, True, PopupProjection.Bottom)
@@ -228,7 +228,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E9_WheelGoesToThePopupUnderTheCursor()
+    Public Sub WheelGoesToThePopupUnderTheCursor()
         Dim oLeftLabel As New Label() With {.Text = "Left"}, oRightLabel As New Label() With {.Text = "Right"}
         Dim oLeft As Popup = Menu(oLeftLabel), oRight As Popup = Menu(oRightLabel)
         oLeft.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
@@ -250,7 +250,7 @@ Public Class PopupTests
     End Function
 
     <Fact>
-    Public Sub E10_ResizeGripResizesThePopupAndItsWidget()
+    Public Sub ResizeGripResizesThePopupAndItsWidget()
         Dim oGallery As New Gallery() With {.CurrentSize = New Size(300, 100)}
         Dim oPopup As New Popup() With {.ResizableWidget = oGallery}
         oPopup.ShowPopup(New Point(400, 300), IntPtr.Zero, True, New Size(300, 120), PopupProjection.Bottom)
@@ -269,7 +269,7 @@ Public Class PopupTests
     End Function
 
     <Fact>
-    Public Sub E11_SuperToolTipShowsAfterHoverWithoutFocus()
+    Public Sub SuperToolTipShowsAfterHoverWithoutFocus()
         Dim oTip As New SuperToolTipItem("Paste", "Paste the clipboard.", Nothing, Nothing)
         Dim oButton As New Button() With {.Text = "Paste", .Font = Windows.Forms.Control.DefaultFont, .ToolTip = oTip}
         oButton.SetBounds(0, 0, 60, 22, Windows.Forms.BoundsSpecified.All)
@@ -289,7 +289,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E12_F1OnAToolTipedWidgetAsksForContextualHelp()
+    Public Sub F1OnAToolTipedWidgetAsksForContextualHelp()
         Dim oTip As New SuperToolTipItem("Paste", "Paste the clipboard.", "Press F1 for help.", Nothing) With {.ContextualHelpId = "paste"}
         Dim oButton As New Button() With {.Text = "Paste", .Font = Windows.Forms.Control.DefaultFont, .ToolTip = oTip}
         oButton.SetBounds(0, 0, 60, 22, Windows.Forms.BoundsSpecified.All)
@@ -309,7 +309,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E17_FadeAnimationRunsTheHoverInAndOut()
+    Public Sub FadeAnimationRunsTheHoverInAndOut()
         Dim oButton As New Button() With {.Text = "Fade", .Font = Windows.Forms.Control.DefaultFont}
         oButton.SetBounds(0, 0, 60, 22, Windows.Forms.BoundsSpecified.All)
         oButton.OnMouseMove(MouseAt(5, 5, Windows.Forms.MouseButtons.None))
@@ -329,7 +329,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E18_ScrollAnimationMovesTheListByItsWholeStep()
+    Public Sub ScrollAnimationMovesTheListByItsWholeStep()
         Dim oList As New RecentDocumentsList() With {.Font = Windows.Forms.Control.DefaultFont}
         For i As Integer = 1 To 6
             oList.Documents.Add(New RecentDocument("Document" & i & ".txt"))
@@ -368,7 +368,7 @@ Public Class PopupTests
     End Function
 
     <Fact>
-    Public Sub E13_AltShowsKeyTipsOverTheRibbon()
+    Public Sub AltShowsKeyTipsOverTheRibbon()
         Dim oPage As RibbonGroupContainer = Nothing
         Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
         oRibbon.ShowKeyTips()
@@ -384,7 +384,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E14_LetterActivatesItsTipAndEscapeStepsBack()
+    Public Sub LetterActivatesItsTipAndEscapeStepsBack()
         Dim oPage As RibbonGroupContainer = Nothing
         Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
         Dim oTips As KeyTipManager = KeyTips(oRibbon)
@@ -400,7 +400,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E15_ArrowsWalkTabsAndApplicationButton()
+    Public Sub ArrowsWalkTabsAndApplicationButton()
         Dim oPage As RibbonGroupContainer = Nothing
         Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
         Dim oTips As KeyTipManager = KeyTips(oRibbon)
@@ -419,7 +419,7 @@ Public Class PopupTests
     End Sub
 
     <Fact>
-    Public Sub E16_ClickOrDeactivationCancelsKeyTips()
+    Public Sub ClickOrDeactivationCancelsKeyTips()
         Dim oPage As RibbonGroupContainer = Nothing
         Dim oRibbon As Ribbon = KeyTipRibbon(oPage)
         Dim oTips As KeyTipManager = KeyTips(oRibbon)

@@ -29,7 +29,7 @@ Public Class RendererTests
     End Function
 
     <Fact>
-    Public Sub F1_TrendyPaintsWidgetsAndCaptionGlyphs()
+    Public Sub TrendyPaintsWidgetsAndCaptionGlyphs()
         Dim oRenderer As IToolkitRenderer = ToolkitManager.GetInstance.Renderer
         Dim aWidgets As WidgetBase() = {New Button() With {.Text = "OK"}, New Label() With {.Text = "Name"}, New GradientPanel(), New PanelWithShadows(), New GroupBox(), New ToolBar(), New InfoPanel(), New GlyphButton()}
         For Each oWidget As WidgetBase In aWidgets
@@ -51,7 +51,7 @@ Public Class RendererTests
     End Sub
 
     <Fact>
-    Public Sub F2_ColorTableSwitchRebuildsPensBrushesAndFormTable()
+    Public Sub ColorTableSwitchRebuildsPensBrushesAndFormTable()
         Using oRenderer As New Trendy()
             Dim iRedraws As Integer
             AddHandler oRenderer.RedrawNeeded, Sub() iRedraws += 1
@@ -71,7 +71,7 @@ Public Class RendererTests
     End Sub
 
     <Fact>
-    Public Sub F3_BlackAndBlueTablesReskinShownForms()
+    Public Sub BlackAndBlueTablesReskinShownForms()
         AnswerPromptsNo()
         Dim oTrendy As Trendy = DirectCast(ToolkitManager.GetInstance.Renderer, Trendy)
         Dim oForm As New SkinnedForm() With {.Size = New Size(300, 200)}
@@ -103,7 +103,7 @@ Public Class RendererTests
     End Sub
 
     <Fact>
-    Public Sub F4_O2k7ThemeLaysOutAndDrawsTheFrame()
+    Public Sub O2k7ThemeLaysOutAndDrawsTheFrame()
         AnswerPromptsNo()
         Dim oTheme As New O2k7Theme()
         Using oForm As New SkinnedForm()
@@ -158,7 +158,7 @@ Public Class RendererTests
     End Sub
 
     <Fact>
-    Public Sub F5_DrawingHelpersShapesColoursImagesAndGlyphs()
+    Public Sub DrawingHelpersShapesColoursImagesAndGlyphs()
         Assert.Equal(Color.FromArgb(128, 128, 128).ToArgb(), DrawingHelpers.DegradeColor(Color.Black, Color.White, 50).ToArgb())
         Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), DrawingHelpers.DegradeColor(Color.FromArgb(10, 20, 30), Color.White, 0).ToArgb())
         Assert.Equal(New RectangleF(10, 10, 100, 50), DrawingHelpers.GetRoundedRectPath(New Rectangle(10, 10, 100, 50), 6).GetBounds())

@@ -71,7 +71,7 @@ Public Class RibbonTests
     End Function
 
     <Fact>
-    Public Sub C1_DalletroRibbonDocksTopAndFollowsHeight()
+    Public Sub DalletroRibbonDocksTopAndFollowsHeight()
         AnswerPromptsNo()
         Dim oRibbon As Ribbon = NewRibbon()
         Using oSurface As New DalletroRibbon()
@@ -85,7 +85,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C2_RibbonLaysOutItsParts()
+    Public Sub RibbonLaysOutItsParts()
         Dim oRibbon As Ribbon = NewRibbon()
         Assert.Equal(New Rectangle(2, 2, 43, 43), oRibbon.AppButton.Bounds)
         Assert.Equal(New Point(45, 1), oRibbon.Qat.Location)
@@ -102,7 +102,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C3_TabClickActivatesPageAndTabsFollowPages()
+    Public Sub TabClickActivatesPageAndTabsFollowPages()
         Dim oRibbon As Ribbon = NewRibbon()
         Dim oTab2 As RibbonGroupContainer = CType(oRibbon.PageSwitcher.Children(1), RibbonGroupContainer)
         Click(oRibbon, Tab(oRibbon, 1))
@@ -114,7 +114,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C4_DoubleClickOnTabMinimizesAndRestores()
+    Public Sub DoubleClickOnTabMinimizesAndRestores()
         Dim oRibbon As Ribbon = NewRibbon()
         oRibbon.OnMouseDoubleClick(MouseAt(Tab(oRibbon, 0).X, Tab(oRibbon, 0).Y))
         Assert.Equal(RibbonDisplayMode.Minimized, oRibbon.GetDisplayMode())
@@ -127,7 +127,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C5_MinimizedTabClickMovesPagesIntoPopup()
+    Public Sub MinimizedTabClickMovesPagesIntoPopup()
         AnswerPromptsNo()
         Dim oRibbon As Ribbon = NewRibbon()
         Dim oHome As WidgetBase = oRibbon.PageSwitcher.Children(0)
@@ -144,7 +144,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C6_NarrowPageCollapsesGroupsAndRestores()
+    Public Sub NarrowPageCollapsesGroupsAndRestores()
         Dim oPage As RibbonGroupContainer = NewPage(700)
         Dim oGroups As RibbonGroup() = oPage.Children.Cast(Of WidgetBase).OfType(Of RibbonGroup).ToArray()
         Assert.All(oGroups, Sub(g) Assert.Equal(RibbonGroupDisplayMode.Large, g.DisplayMode))
@@ -163,7 +163,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C7_CollapsedGroupHandsItsChildrenToAPopupCopy()
+    Public Sub CollapsedGroupHandsItsChildrenToAPopupCopy()
         AnswerPromptsNo()
         Dim oPage As RibbonGroupContainer = NewPage(700)
         Dim oGroup As RibbonGroup = oPage.Children.Cast(Of WidgetBase).OfType(Of RibbonGroup).ElementAt(1)
@@ -183,7 +183,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C8_DialogLauncherSitsInCaptionAndClicks()
+    Public Sub DialogLauncherSitsInCaptionAndClicks()
         Dim oGroup As RibbonGroup = NewGroup("Clipboard", 0, "Paste")
         oGroup.Font = oFont
         Dim oLauncher As New ShowDialogButton() With {.Size = New Size(16, 16)}
@@ -198,7 +198,7 @@ Public Class RibbonTests
         Assert.True(bClicked)
     End Sub
     <Fact>
-    Public Sub C9_DropDownRibbonButtonsDrawTheirArrow()
+    Public Sub DropDownRibbonButtonsDrawTheirArrow()
         For Each eRelation As Windows.Forms.TextImageRelation In {Windows.Forms.TextImageRelation.ImageAboveText, Windows.Forms.TextImageRelation.ImageBeforeText}
             Dim oPlain As Color = ArrowPixel(eRelation, False), oSplit As Color = ArrowPixel(eRelation, True)
             Assert.NotEqual(oPlain.ToArgb(), oSplit.ToArgb())
@@ -221,7 +221,7 @@ Public Class RibbonTests
     End Function
 
     <Fact>
-    Public Sub C10_ButtonGroupTakesItsButtonsWidth()
+    Public Sub ButtonGroupTakesItsButtonsWidth()
         Dim oGroup As New ButtonGroup() With {.Font = oFont}
         oGroup.Children.AddRange(New WidgetBase() {New ToolBarButton(), New ToolBarButton(), New ToolBarButton()})
         LayOut(oGroup)
@@ -234,7 +234,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C11_RibbonStackLayoutStacksRows()
+    Public Sub RibbonStackLayoutStacksRows()
         Dim oStack As New RibbonStackLayout() With {.Font = oFont, .LayoutType = StackLayoutType.Vertical}
         oStack.Children.AddRange(New WidgetBase() {New ToolBarButton(), New ToolBarButton(), New ToolBarButton()})
         oStack.SetBoundsCore(0, 0, 66, 61, Windows.Forms.BoundsSpecified.All)
@@ -247,7 +247,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C13_GalleryGridScrollsWithWheel()
+    Public Sub GalleryGridScrollsWithWheel()
         Dim oGallery As New Gallery()
         For i As Integer = 1 To 9
             oGallery.Children.Add(New GalleryButton())
@@ -278,7 +278,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C14_GroupGalleryExpandButtonOpensPopupGallery()
+    Public Sub GroupGalleryExpandButtonOpensPopupGallery()
         AnswerPromptsNo()
         Dim oGallery As New RibbonGroupGallery() With {.Popup = New RibbonGalleryPopup()}
         For i As Integer = 1 To 6
@@ -303,7 +303,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C15_QatSitsInTitleBarOrBelow()
+    Public Sub QatSitsInTitleBarOrBelow()
         Dim oRibbon As Ribbon = NewRibbon()
         oRibbon.QatPosition = QatPosition.Below
         LayOut(oRibbon)
@@ -315,7 +315,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C16_MenuItemTogglesQatPosition()
+    Public Sub MenuItemTogglesQatPosition()
         Dim oRibbon As Ribbon = NewRibbon()
         Dim oItem As New RibbonActionMenuItem() With {.Ribbon = oRibbon, .Action = RibbonMenuItemAction.ShowBelow}
         Dim oMenu As New Popup() With {.Font = oFont}
@@ -330,7 +330,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C17_QatOptionsMenuFollowsRibbon()
+    Public Sub QatOptionsMenuFollowsRibbon()
         Dim oRibbon As Ribbon = NewRibbon()
         Dim oMinimize As New RibbonActionMenuItem() With {.Ribbon = oRibbon, .Action = RibbonMenuItemAction.MinimizeRibbon}
         Dim oMenu As New Popup() With {.Font = oFont}
@@ -360,7 +360,7 @@ Public Class RibbonTests
     End Function
 
     <Fact>
-    Public Sub C18_ApplicationMenuPlacesItemsListAndButtons()
+    Public Sub ApplicationMenuPlacesItemsListAndButtons()
         Dim oMenu As ApplicationMenu = NewMenu()
         LayOut(oMenu)
         Dim oRight As Integer = 355 - oMenu.Margin.Right - 6, oBottom As Integer = 216 - oMenu.Margin.Bottom - 4
@@ -382,7 +382,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C19_ApplicationMenuItemOpensSubmenuPanel()
+    Public Sub ApplicationMenuItemOpensSubmenuPanel()
         AnswerPromptsNo()
         Dim oMenu As ApplicationMenu = NewMenu()
         Dim oSave As New ApplicationMenuItem() With {.Text = " Save", .DropDown = New Popup() With {.Font = oFont}}
@@ -406,7 +406,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C20_RecentDocumentClickIsReported()
+    Public Sub RecentDocumentClickIsReported()
         Dim oMenu As ApplicationMenu = NewMenu()
         ' As FormRibbon_Load does.
         oMenu.RecentDocuments.Add(New RecentDocument("c:\template.ext"))
@@ -425,7 +425,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C21_HelpButtonRaisesHelpButtonClicked()
+    Public Sub HelpButtonRaisesHelpButtonClicked()
         Dim oRibbon As Ribbon = NewRibbon()
         Dim iRaised As Integer
         AddHandler oRibbon.HelpButtonClicked, Sub() iRaised += 1
@@ -439,7 +439,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C22_SkinnedFormShowsRibbonCaptionButtons()
+    Public Sub SkinnedFormShowsRibbonCaptionButtons()
         Dim oRibbon As Ribbon = NewRibbon()
         Assert.Equal(731, oRibbon.GetCachedBounds().Right)
         Using oForm As New Dalletro.Forms.DalletroForm.DalletroForm()
@@ -466,7 +466,7 @@ Public Class RibbonTests
     End Function
 
     <Fact>
-    Public Sub C23_StatusBarExtensionAndGrip()
+    Public Sub StatusBarExtensionAndGrip()
         AnswerPromptsNo()
         Dim oBar As StatusBar = NewStatusBar()
         Dim oWidgets As WidgetBase() = oBar.Children.ToArray()
@@ -500,7 +500,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub C24_StatusBarButtonGroupLaysOutItsButtons()
+    Public Sub StatusBarButtonGroupLaysOutItsButtons()
         Dim oGroup As New StatusBarButtonGroup()
         Dim oFirst As New StatusBarButton(), oSecond As New StatusBarButton()
         oGroup.Children.AddRange(New WidgetBase() {oFirst, oSecond})
@@ -559,7 +559,7 @@ Public Class RibbonTests
         Assert.Equal("c:\doc2.ext", oClicked.FileName)
     End Sub
     <Fact>
-    Public Sub C12_RibbonComboBoxArrowStripAndItems()
+    Public Sub RibbonComboBoxArrowStripAndItems()
         ' FormRibbon's size combo in its stack layout: twelve sizes, drop-down list, 45x23.
         Dim oCombo As New RibbonComboBox() With {.Font = oFont, .DropDownStyle = Windows.Forms.ComboBoxStyle.DropDownList, .DropDownSize = New Size(120, 80), .Padding = New Windows.Forms.Padding(0, 0, 16, 0), .Size = New Size(45, 23)}
         oCombo.Items.AddRange(New Object() {"10", "12", "14", "16", "18", "20", "22", "24", "34", "36", "48", "72"})

@@ -1,6 +1,6 @@
 Public Class WidgetBaseTests
     <Fact>
-    Public Sub B5_SetBoundsDockMarginPadding()
+    Public Sub SetBoundsDockMarginPadding()
         Dim oPanel As New Panel()
         oPanel.SetBoundsCore(0, 0, 200, 100, Windows.Forms.BoundsSpecified.All)
         Dim oTop As New Label() With {.AutoSize = False}
@@ -20,7 +20,7 @@ Public Class WidgetBaseTests
     End Sub
 
     <Fact>
-    Public Sub B2_PressReachesChildUnderPointer()
+    Public Sub PressReachesChildUnderPointer()
         Dim oPanel As New Panel()
         oPanel.SetBoundsCore(0, 0, 200, 100, Windows.Forms.BoundsSpecified.All)
         Dim oLeft As New Button(), oRight As New Button()

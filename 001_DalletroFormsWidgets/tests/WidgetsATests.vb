@@ -5,7 +5,7 @@ Imports MouseButtons = System.Windows.Forms.MouseButtons
 Imports Padding = System.Windows.Forms.Padding
 
 ''' <summary>
-''' Jobs B1-B20: the surface, routing, focus, timer service, common events, and the panels, labels,
+''' The surface, routing, focus, timer service, common events, and the panels, labels,
 ''' buttons, check boxes, radio buttons and hyperlinks. Nested widgets are driven without a surface
 ''' (a nested widget's surface bounds need a hidden string) and laid out as their first paint would.
 ''' </summary>
@@ -62,7 +62,7 @@ Public Class WidgetsATests
     End Class
 
     <Fact>
-    Public Sub B1_SurfaceMainContainerFillsAndPaints()
+    Public Sub SurfaceMainContainerFillsAndPaints()
         Dim oMain As New GradientPanel()
         Dim iPaints As Integer = 0
         AddHandler oMain.DrawBackground, Sub(s, e) iPaints += 1
@@ -86,7 +86,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B3_TabWalksNestedContainersAndKeysReachTheWidget()
+    Public Sub TabWalksNestedContainersAndKeysReachTheWidget()
         Dim oFirst As New Button() With {.TabIndex = 0}
         Dim oInGroupA As New Checkbox() With {.TabIndex = 1}
         Dim oInGroupB As New Checkbox() With {.TabIndex = 0}
@@ -111,7 +111,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B4_TimerServiceNotifiesItsOneSubscriber()
+    Public Sub TimerServiceNotifiesItsOneSubscriber()
         Dim oSurface As HostSurface = NewSurface(New GradientPanel())
         Try
             Dim oFirst As New Subscriber(), oSecond As New Subscriber()
@@ -133,7 +133,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B6_DrawEventsWrapTheWidgetsOwnPainting()
+    Public Sub DrawEventsWrapTheWidgetsOwnPainting()
         Dim oLabel As New Label() With {.AutoSize = False, .BackColor = Color.White}
         Dim oPanel As Panel = NewPanel(100, 50, oLabel)
         oLabel.SetBounds(10, 10, 60, 20, Windows.Forms.BoundsSpecified.All)
@@ -151,7 +151,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B7_BoundWidgetsFollowTheCurrentItem()
+    Public Sub BoundWidgetsFollowTheCurrentItem()
         Dim oPeople As New List(Of Person) From {New Person With {.Name = "Ann"}, New Person With {.Name = "Bob", .Member = True}}
         Dim oName As New Label(), oMember As New Checkbox()
         Dim oMain As Panel = NewPanel(200, 100, oName, oMember)
@@ -168,11 +168,11 @@ Public Class WidgetsATests
     End Sub
 
     ''' <summary>
-    ''' CHECK B8: nothing on the surface forwards drag events; a widget raises them when a host
+    ''' nothing on the surface forwards drag events; a widget raises them when a host
     ''' calls it as the drop target it is.
     ''' </summary>
     <Fact>
-    Public Sub B8_DropTargetRaisesDragEvents()
+    Public Sub DropTargetRaisesDragEvents()
         Dim oButton As New Button()
         Dim oSeen As New List(Of String)
         AddHandler oButton.DragEnter, Sub(s, e) oSeen.Add("enter " & CStr(e.Data.GetData(GetType(String))))
@@ -189,11 +189,11 @@ Public Class WidgetsATests
     End Sub
 
     ''' <summary>
-    ''' CHECK B9: nothing opens a widget's ContextMenu; a right click reaches the widget, whose
+    ''' nothing opens a widget's ContextMenu; a right click reaches the widget, whose
     ''' handler finds its menu there.
     ''' </summary>
     <Fact>
-    Public Sub B9_RightClickReachesTheWidgetWithItsContextMenu()
+    Public Sub RightClickReachesTheWidgetWithItsContextMenu()
         Dim oButton As New Button()
         Dim oMain As Panel = NewPanel(200, 100, oButton)
         oButton.SetBounds(10, 10, 80, 20, Windows.Forms.BoundsSpecified.All)
@@ -211,7 +211,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B10_PanelDocksChildrenInOrder()
+    Public Sub PanelDocksChildrenInOrder()
         Dim oLeft As New Panel() With {.Width = 30}, oTop As New Panel() With {.Height = 20}
         Dim oBottom As New Panel() With {.Height = 10}, oRight As New Panel() With {.Width = 40}
         Dim oFill As New Panel(), oAfterFill As New Panel()
@@ -236,7 +236,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B11_GradientPanelPaintsItsGradient()
+    Public Sub GradientPanelPaintsItsGradient()
         Dim oGradient As New GradientPanel()
         oGradient.SetBoundsCore(0, 0, 100, 100, Windows.Forms.BoundsSpecified.All)
         Using oBitmap As Bitmap = PaintOn(oGradient, 100, 100)
@@ -246,7 +246,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B12_PanelWithShadowsFillsAndFramesItsContent()
+    Public Sub PanelWithShadowsFillsAndFramesItsContent()
         Dim oContent As New Panel() With {.Dock = DockStyle.Fill}
         Dim oShadows As New PanelWithShadows()
         oShadows.Children.Add(oContent)
@@ -263,7 +263,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B13_InfoPanelDrawsItsTextBesideTheIcon()
+    Public Sub InfoPanelDrawsItsTextBesideTheIcon()
         Dim oInfo As New InfoPanel() With {.Text = "Click on one of the above buttons."}
         oInfo.Dock = DockStyle.Top
         oInfo.Height = 40
@@ -278,7 +278,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B14_GroupBoxFadesOnHover()
+    Public Sub GroupBoxFadesOnHover()
         Dim oGroup As New GroupBox() With {.Text = "Options"}
         Dim oMain As Panel = NewPanel(200, 100, oGroup)
         oGroup.SetBounds(10, 10, 150, 80, Windows.Forms.BoundsSpecified.All)
@@ -295,7 +295,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B15_PictureBoxDrawsItsImageAtNaturalSize()
+    Public Sub PictureBoxDrawsItsImageAtNaturalSize()
         Dim oImage As Bitmap = SolidImage(20, 10, Color.Red)
         Dim oPicture As New PictureBox() With {.Image = oImage, .ShowBorder = False}
         Dim oMain As Panel = NewPanel(200, 100, oPicture)
@@ -307,7 +307,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B16_LabelLaysOutTextAndImage()
+    Public Sub LabelLaysOutTextAndImage()
         Dim oImage As Bitmap = SolidImage(16, 16, Color.Red)
         Dim oLabel As New Label() With {.Text = "Name", .Image = oImage, .Padding = New Padding(2)}
         Dim oMain As Panel = NewPanel(200, 100, oLabel)
@@ -333,7 +333,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B17_ButtonFadesAndClicksOnRelease()
+    Public Sub ButtonFadesAndClicksOnRelease()
         Dim oButton As New Button() With {.Text = "OK"}
         Dim oMain As Panel = NewPanel(200, 100, oButton)
         oButton.SetBounds(10, 10, 80, 24, Windows.Forms.BoundsSpecified.All)
@@ -357,7 +357,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B18_CheckboxTogglesThroughItsStates()
+    Public Sub CheckboxTogglesThroughItsStates()
         Dim oCheck As New Checkbox() With {.Text = "Private customer", .ThreeState = True}
         Dim oMain As Panel = NewPanel(200, 100, oCheck)
         oCheck.Location = New Point(10, 10)
@@ -388,7 +388,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B19_RadioButtonChecksItselfAndUnchecksSiblings()
+    Public Sub RadioButtonChecksItselfAndUnchecksSiblings()
         Dim oMr As New RadioButton() With {.Text = "Mr"}, oMrs As New RadioButton() With {.Text = "Mrs"}
         Dim oGroup As New GroupBox()
         oGroup.Children.AddRange(New WidgetBase() {oMr, oMrs})
@@ -417,7 +417,7 @@ Public Class WidgetsATests
     End Sub
 
     <Fact>
-    Public Sub B20_HyperlinkUnderlinesOnHotAndClicksOnPress()
+    Public Sub HyperlinkUnderlinesOnHotAndClicksOnPress()
         Dim oLink As New Hyperlink() With {.Text = "www", .Effect = HyperlinkEffect.UnderlineOnHot, .AutoSize = False}
         Dim oMain As Panel = NewPanel(200, 100, oLink)
         oLink.SetBounds(10, 10, 60, 30, Windows.Forms.BoundsSpecified.All)

@@ -8,7 +8,7 @@ Imports ComboBoxStyle = System.Windows.Forms.ComboBoxStyle
 Imports Dalletro.Forms.Widgets.Rendering
 
 ''' <summary>
-''' Jobs B21-B39: the widgets in their containers, driven as a program's events would drive them.
+''' The widgets in their containers, driven as a program's events would drive them.
 ''' </summary>
 Public Class WidgetsBTests
 
@@ -50,7 +50,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B21_ProgressBarDrawsValueShare()
+    Public Sub ProgressBarDrawsValueShare()
         Dim oBar As New ProgressBar() With {.Font = SystemFonts.DefaultFont}
         oBar.SetBounds(0, 0, 100, 16, BoundsSpecified.All)
         oBar.Value = 25
@@ -64,7 +64,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B22_SplitButtonArrowOrWholeOpensDropDown()
+    Public Sub SplitButtonArrowOrWholeOpensDropDown()
         Dim oSurface As HostSurface = NewSurface(New Panel())
         Try
             Dim oButton As New SplitButton() With {.SplitButtonStyle = SplitButtonStyle.Independant}
@@ -95,7 +95,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B24_TrackBarStepsDragsAndClamps()
+    Public Sub TrackBarStepsDragsAndClamps()
         Dim oPanel As Panel = NewPanel()
         Dim oBar As New TrackBar()
         oPanel.Children.Add(oBar)
@@ -118,7 +118,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B26_TextFieldTypesSelectsAndDeletes()
+    Public Sub TextFieldTypesSelectsAndDeletes()
         Dim oField As New TextField()
         Dim oSurface As HostSurface = NewSurface(oField)
         Try
@@ -171,7 +171,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B29_ComboBoxPlacesArrowBindsAndOpensList()
+    Public Sub ComboBoxPlacesArrowBindsAndOpensList()
         Dim oCombo As New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .DrawMode = ListBoxDrawMode.OwnerDraw, .DropDownSize = New Size(120, 100)}
         oCombo.DataSource = New List(Of FontFamily)(FontFamily.Families.Take(3))
         oCombo.DisplayMember = "Name"
@@ -189,7 +189,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B33_ColorPickerPicksHoveredSwatch()
+    Public Sub ColorPickerPicksHoveredSwatch()
         Dim oPopup As New Popup()
         oPopup.SetBoundsCore(0, 0, 200, 40, BoundsSpecified.All)
         Dim oPicker As New ColorPicker()
@@ -206,7 +206,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B34_SplitterDragResizesPreviousSibling()
+    Public Sub SplitterDragResizesPreviousSibling()
         Dim oPanel As Panel = NewPanel(200, 100)
         Dim oLeft As New Panel() With {.Dock = DockStyle.Left, .Width = 50}
         Dim oSplitter As New Splitter() With {.LiveResize = True}
@@ -231,7 +231,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B38_VScrollBarArrowsShaftAndThumbDrag()
+    Public Sub VScrollBarArrowsShaftAndThumbDrag()
         Dim oPanel As Panel = NewPanel()
         Dim oBar As New VScrollBar()
         oPanel.Children.Add(oBar)
@@ -267,7 +267,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B23_ToolBarLaysOutButtonStylesAndClicks()
+    Public Sub ToolBarLaysOutButtonStylesAndClicks()
         Dim oBar As New ToolBar() With {.Font = SystemFonts.DefaultFont}
         oBar.SetBounds(0, 0, 300, 24, BoundsSpecified.All)
         Dim oImage As New ToolBarButton() With {.Image = New Bitmap(16, 16)}
@@ -293,7 +293,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B25_GlyphButtonDrawsGlyphRepeatButtonClicks()
+    Public Sub GlyphButtonDrawsGlyphRepeatButtonClicks()
         Dim oGlyph As New GlyphButton(GlyphButtonType.DownArrow)
         oGlyph.SetBounds(0, 0, 20, 20, BoundsSpecified.All)
         Using oBitmap As Bitmap = PaintOn(oGlyph, 20, 20, KnownColor.White)
@@ -311,7 +311,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B27_TypedTextFieldTakesOnlyANumber()
+    Public Sub TypedTextFieldTakesOnlyANumber()
         Dim oField As New TypedTextField()
         Dim sSeparator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim sMinus As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NegativeSign
@@ -324,7 +324,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B28_NumericUpDownStepsClampsAndParses()
+    Public Sub NumericUpDownStepsClampsAndParses()
         Dim oPanel As Panel = NewPanel()
         Dim oUpDown As New NumericUpDown()
         oPanel.Children.Add(oUpDown)
@@ -368,7 +368,7 @@ Public Class WidgetsBTests
     End Class
 
     <Fact>
-    Public Sub B30_ListBoxClicksKeysWheelAndOwnerDraw()
+    Public Sub ListBoxClicksKeysWheelAndOwnerDraw()
         Dim oPanel As Panel = NewPanel()
         Dim oList As New ListBox()
         oPanel.Children.Add(oList)
@@ -406,7 +406,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B31_DateTimePickerOpensMonthCalendarPopup()
+    Public Sub DateTimePickerOpensMonthCalendarPopup()
         Dim oPicker As New DateTimePicker()
         LayOut(oPicker)
         Dim oArrow As WidgetBase = oPicker.Children(0)
@@ -435,7 +435,7 @@ Public Class WidgetsBTests
     End Function
 
     <Fact>
-    Public Sub B32_MonthCalendarMonthsSelectAndDoubleClick()
+    Public Sub MonthCalendarMonthsSelectAndDoubleClick()
         Dim oPanel As Panel = NewPanel()
         Dim oCalendar As New MonthCalendar()
         oPanel.Children.Add(oCalendar)
@@ -476,7 +476,7 @@ Public Class WidgetsBTests
     End Function
 
     <Fact>
-    Public Sub B35_TabClickShowsItsPage()
+    Public Sub TabClickShowsItsPage()
         Dim oSwitcher As PageSwitcher = Nothing
         Dim oOne As New TabPage() With {.Text = "One"}, oTwo As New TabPage() With {.Text = "Two"}
         Dim oTabs As TabControl = NewTabs(oSwitcher, oOne, oTwo)
@@ -491,7 +491,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B36_PageSwitcherSwitchesWithoutSlide()
+    Public Sub PageSwitcherSwitchesWithoutSlide()
         Dim oSwitcher As New PageSwitcher()
         Dim oOne As New TabPage() With {.BackColor = Color.Red}, oTwo As New TabPage() With {.BackColor = Color.Blue}
         oSwitcher.Children.AddRange(New WidgetBase() {oOne, oTwo})
@@ -507,7 +507,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B37_StackLayoutStacksAndArrowsFollowOverflow()
+    Public Sub StackLayoutStacksAndArrowsFollowOverflow()
         Dim oStack As New StackLayoutContainer() With {.LayoutType = StackLayoutType.Vertical, .ItemSpacing = 2}
         oStack.SetBounds(0, 0, 100, 100, BoundsSpecified.All)
         Dim oA As New ToolBarSeparator(), oB As New ToolBarSeparator()
@@ -530,7 +530,7 @@ Public Class WidgetsBTests
     End Sub
 
     <Fact>
-    Public Sub B39_WidgetControlHostKeepsControlEnabledInStep()
+    Public Sub WidgetControlHostKeepsControlEnabledInStep()
         Dim oPanel As Panel = NewPanel()
         Dim oTextBox As New Windows.Forms.TextBox()
         Dim oHost As New WidgetControlHost(oTextBox)

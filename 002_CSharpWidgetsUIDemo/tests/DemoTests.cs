@@ -89,7 +89,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		public DemoTests() { DemoHost.AnswerPromptsNo(); }
 
 		[Fact]
-		public void A1_StartPassesLicenceCheckThenStopsAtHiddenString()
+		public void StartPassesLicenceCheckThenStopsAtHiddenString()
 		{
 			// Program.Main as the runtime starts it: the licence prompts are answered No, then
 			// FormMain.InitializeComponent changes a nested widget on the live surface.
@@ -100,7 +100,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A2_RibbonButtonOpensFormRibbonWhichStopsWhenTheRibbonTakesItsTabBar()
+		public void RibbonButtonOpensFormRibbonWhichStopsWhenTheRibbonTakesItsTabBar()
 		{
 			// FormRibbon's surfaces pass the licence check; then InitializeComponent gives the
 			// ribbon, already on its live DalletroRibbon, its tab bar: the tab bar rebuilds its tab
@@ -115,7 +115,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A3_WidgetsButtonOpensFormWidgetsWhichStopsAtHiddenString()
+		public void WidgetsButtonOpensFormWidgetsWhichStopsAtHiddenString()
 		{
 			FormMain oMain = DemoHost.Behind<FormMain>();
 			var e = Assert.Throws<MissingMemberException>(() => DemoHost.Raise(oMain, "button_widgets_Click", oMain, EventArgs.Empty));
@@ -124,7 +124,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A3_CustomersFollowTheListThroughDataBindingBehindTheSurface()
+		public void CustomersFollowTheListThroughDataBindingBehindTheSurface()
 		{
 			// FormWidgets' widgets joined as its InitializeComponent joins them, without the
 			// HostSurface that the hidden string stops.
@@ -153,7 +153,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A4_ExitButtonEndsTheApplication()
+		public void ExitButtonEndsTheApplication()
 		{
 			var oForm = new Form();
 			oForm.Show();
@@ -165,7 +165,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A5_LoadPutsThreeRecentDocumentsInTheApplicationMenu()
+		public void LoadPutsThreeRecentDocumentsInTheApplicationMenu()
 		{
 			// FormRibbon's application menu (Options, Exit, four items, 355x216) and its worker.
 			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
@@ -188,7 +188,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A6_FontWorkerBindsOnlyRegularFamiliesToTheFontCombo()
+		public void FontWorkerBindsOnlyRegularFamiliesToTheFontCombo()
 		{
 			// FormRibbon's font combo and worker, joined as its InitializeComponent joins them; the
 			// load starts the worker.
@@ -214,7 +214,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A7_FontComboRaisesDrawListItemAndEachFontIsDrawnInItsOwnFace()
+		public void FontComboRaisesDrawListItemAndEachFontIsDrawnInItsOwnFace()
 		{
 			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
 			var oCombo = new RibbonComboBox { DrawMode = ListBoxDrawMode.OwnerDraw, DropDownSize = new Size(120, 200), DropDownStyle = ComboBoxStyle.DropDownList };
@@ -251,7 +251,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A8_ThemeMenuSwitchesTrendyColourTableAndRepaints()
+		public void ThemeMenuSwitchesTrendyColourTableAndRepaints()
 		{
 			FormRibbon oRibbon = DemoHost.Behind<FormRibbon>();
 			var oTrendy = (Trendy)ToolkitManager.GetInstance().Renderer;
@@ -270,7 +270,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A9_ZoomSliderSetsLabelAndProgressBar()
+		public void ZoomSliderSetsLabelAndProgressBar()
 		{
 			// FormRibbon's status bar: progress bar, then the "NN %" label and the slider at the
 			// right, joined to the form's handler as its InitializeComponent joins them.
@@ -303,7 +303,7 @@ namespace CSharpWidgetsUIDemo.Tests
 		}
 
 		[Fact]
-		public void A10_RibbonShowcaseReadsItsImagesAndTooltipsFromItsResources()
+		public void RibbonShowcaseReadsItsImagesAndTooltipsFromItsResources()
 		{
 			var oResources = new ComponentResourceManager(typeof(FormRibbon));
 			Assert.IsType<Bitmap>(oResources.GetObject("applicationButton1.Image"));
