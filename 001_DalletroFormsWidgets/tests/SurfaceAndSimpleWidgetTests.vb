@@ -9,7 +9,7 @@ Imports Padding = System.Windows.Forms.Padding
 ''' buttons, check boxes, radio buttons and hyperlinks. Nested widgets are driven without a surface
 ''' (a nested widget's surface bounds need a hidden string) and laid out as their first paint would.
 ''' </summary>
-Public Class WidgetsATests
+Public Class SurfaceAndSimpleWidgetTests
     Private Shared ReadOnly oTextFont As New Font(FontFamily.GenericSansSerif, 9)
 
     Private Shared Function CountPixels(ByVal oBitmap As Bitmap, ByVal oArea As Rectangle, ByVal fTest As Func(Of Color, Boolean)) As Integer

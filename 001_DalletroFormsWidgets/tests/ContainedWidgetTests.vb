@@ -10,7 +10,7 @@ Imports Dalletro.Forms.Widgets.Rendering
 ''' <summary>
 ''' The widgets in their containers, driven as a program's events would drive them.
 ''' </summary>
-Public Class WidgetsBTests
+Public Class ContainedWidgetTests
 
     Private Shared Sub Click(ByVal oContainer As ContainerBase, ByVal x As Integer, ByVal y As Integer)
         oContainer.OnMouseDown(MouseAt(x, y))
