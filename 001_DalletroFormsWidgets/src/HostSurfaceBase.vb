@@ -371,7 +371,7 @@ Public MustInherit Class HostSurfaceBase
         'DWM activade.
         'The main point this redirection is catch the mouse buttons events managed by the Non-Client area of the host
         'and rediret it to the Widget Representation also called Client area.
-        If m.Msg = &H84 Then '&H84 = WM_NCHITTEST
+        If m.Msg = Dalletro.Forms.Common.Win32.WM_NCHITTEST Then
             For Each oRedirector As INcMessageRedirector In Me.oNonClientMessagesRedirections
                 ' LParam carries screen coordinates. Point(Integer) takes X from the low word
                 ' and Y from the high word. The first redirector that claims the point wins.

@@ -34,7 +34,7 @@ Namespace Widgets
         Else
           params.Parent = IntPtr.Zero
           ' The host form has to keep focus, or PreFilterMessage ignores the keys.
-          params.ExStyle = params.ExStyle Or &H8000000 Or &H80 Or &H8
+          params.ExStyle = params.ExStyle Or Win32.WS_EX_NOACTIVATE Or Win32.WS_EX_TOOLWINDOW Or Win32.WS_EX_TOPMOST
         End If
 
         Return params
@@ -84,7 +84,7 @@ Namespace Widgets
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-      If m.Msg = &H84 Then ' WM_NCHITTEST
+      If m.Msg = Win32.WM_NCHITTEST Then
         ' Mouse input goes to the window below, where the filter then closes the tips.
         m.Result = New IntPtr(-1) ' HTTRANSPARENT
         Return
