@@ -219,8 +219,8 @@ Partial Public Class Trendy
 
         Dim oRect As Rectangle = oButton.Bounds
 
-        Dim _highlgtStarttr As Integer = 255
-        Dim _highlgtEndtr As Integer = 255
+        Dim iHotTransparency As Integer = 255
+        Dim iPressedTransparency As Integer = 255
         Dim _aniSource As AnimationEvent = AnimationEvent.None
 
         ' The left edge slopes 16 pixels across before the top. The right edge stays 6 pixels
@@ -237,8 +237,8 @@ Partial Public Class Trendy
         ' AnimationEvent.None. CType throws InvalidCastException if CurrentAnimation is anything
         ' other than a FadeAnimation.
         If oButton.CurrentAnimation Is Nothing = False Then
-            _highlgtStarttr = CType(oButton.CurrentAnimation, FadeAnimation).HotTransparency
-            _highlgtEndtr = CType(oButton.CurrentAnimation, FadeAnimation).PressedTransparency
+            iHotTransparency = CType(oButton.CurrentAnimation, FadeAnimation).HotTransparency
+            iPressedTransparency = CType(oButton.CurrentAnimation, FadeAnimation).PressedTransparency
             _aniSource = CType(oButton.CurrentAnimation, FadeAnimation).AnimationSource
             If oButton.CurrentAnimation.HasFinished Then
                 oButton.CurrentAnimation = Nothing
@@ -282,8 +282,8 @@ Partial Public Class Trendy
         If oButton.IsHot() OrElse oButton.State = WidgetState.Pressed OrElse _
             _aniSource <> AnimationEvent.None Then
 
-            Using oBrush As New LinearGradientBrush(oButton.Bounds, Color.FromArgb(_highlgtStarttr, oColorTable.HighLightColor1), _
-                                                    Color.FromArgb(_highlgtStarttr, oColorTable.HighLightColor2), LinearGradientMode.Vertical)
+            Using oBrush As New LinearGradientBrush(oButton.Bounds, Color.FromArgb(iHotTransparency, oColorTable.HighLightColor1), _
+                                                    Color.FromArgb(iHotTransparency, oColorTable.HighLightColor2), LinearGradientMode.Vertical)
                 oBrush.Blend = oButtonBlend
                 oGraphics.FillPolygon(oBrush, newPoints)
             End Using
@@ -291,12 +291,12 @@ Partial Public Class Trendy
             If oButton.State = WidgetState.Pressed Then
                 ' The pressed overlay alpha is 70 scaled by the pressed transparency. At 255 it is
                 ' 70; at 128 it is CInt(35.14) = 35.
-                Using oFill As New SolidBrush(Color.FromArgb(CInt(70 * _highlgtEndtr / 255), oColorTable.PushedColor))
+                Using oFill As New SolidBrush(Color.FromArgb(CInt(70 * iPressedTransparency / 255), oColorTable.PushedColor))
                     oGraphics.FillPolygon(oFill, newPoints)
                 End Using
             End If
 
-            Using _pen As New Pen(Color.FromArgb(_highlgtStarttr, oColorTable.HotButtonBorder))
+            Using _pen As New Pen(Color.FromArgb(iHotTransparency, oColorTable.HotButtonBorder))
                 oGraphics.DrawPolygon(_pen, newPoints)
             End Using
         End If
@@ -354,15 +354,15 @@ Partial Public Class Trendy
             oRect.Height -= 1
         End If
 
-        Dim _highlgtStarttr As Integer = 255
-        Dim _highlgtEndtr As Integer = 255
+        Dim iHotTransparency As Integer = 255
+        Dim iPressedTransparency As Integer = 255
         Dim _aniSource As AnimationEvent = AnimationEvent.None
 
         ' Same order as the Visual Studio tab: the values are read first, then a finished
         ' animation is dropped, so its final frame is still drawn once.
         If oButton.CurrentAnimation Is Nothing = False Then
-            _highlgtStarttr = CType(oButton.CurrentAnimation, FadeAnimation).HotTransparency
-            _highlgtEndtr = CType(oButton.CurrentAnimation, FadeAnimation).PressedTransparency
+            iHotTransparency = CType(oButton.CurrentAnimation, FadeAnimation).HotTransparency
+            iPressedTransparency = CType(oButton.CurrentAnimation, FadeAnimation).PressedTransparency
             _aniSource = CType(oButton.CurrentAnimation, FadeAnimation).AnimationSource
             If oButton.CurrentAnimation.HasFinished Then
                 oButton.CurrentAnimation = Nothing
@@ -388,19 +388,19 @@ Partial Public Class Trendy
             If oButton.IsHot() OrElse oButton.State = WidgetState.Pressed OrElse _
         _aniSource <> AnimationEvent.None Then
 
-                Using oBrush As New LinearGradientBrush(oButton.Bounds, Color.FromArgb(_highlgtStarttr, oColorTable.HighLightColor1), _
-                                                        Color.FromArgb(_highlgtStarttr, oColorTable.HighLightColor2), LinearGradientMode.Vertical)
+                Using oBrush As New LinearGradientBrush(oButton.Bounds, Color.FromArgb(iHotTransparency, oColorTable.HighLightColor1), _
+                                                        Color.FromArgb(iHotTransparency, oColorTable.HighLightColor2), LinearGradientMode.Vertical)
                     oBrush.Blend = oButtonBlend
                     oGraphics.FillRectangle(oBrush, oRect)
                 End Using
 
                 If oButton.State = WidgetState.Pressed Then
-                    Using oFill As New SolidBrush(Color.FromArgb(CInt(70 * _highlgtEndtr / 255), oColorTable.PushedColor))
+                    Using oFill As New SolidBrush(Color.FromArgb(CInt(70 * iPressedTransparency / 255), oColorTable.PushedColor))
                         oGraphics.FillRectangle(oFill, oRect)
                     End Using
                 End If
 
-                Using _pen As New Pen(Color.FromArgb(_highlgtStarttr, oColorTable.HotButtonBorder))
+                Using _pen As New Pen(Color.FromArgb(iHotTransparency, oColorTable.HotButtonBorder))
                     oGraphics.DrawRectangle(_pen, oRect)
                 End Using
             End If

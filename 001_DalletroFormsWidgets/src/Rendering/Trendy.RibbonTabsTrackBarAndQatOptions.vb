@@ -214,7 +214,7 @@ Namespace Rendering
                 ' afterwards, whatever it was before.
                 g.SmoothingMode = SmoothingMode.AntiAlias
 
-                Using octowave As LinearGradientBrush = New LinearGradientBrush(oButton.Bounds, _
+                Using oHotBrush As LinearGradientBrush = New LinearGradientBrush(oButton.Bounds, _
                                                              oColorTable.RibbonPageSwitcherBgColor1, _
                                                              ControlPaint.LightLight(oColorTable.RibbonPageSwitcherBgColor1), _
                                                              LinearGradientMode.Horizontal)
@@ -224,9 +224,9 @@ Namespace Rendering
                     Dim oblend As Blend = New Blend(3)
                     oblend.Factors = New Single() {0.0F, 1.0F, 0.0F}
                     oblend.Positions = New Single() {0.0F, 0.5F, 1.0F}
-                    octowave.Blend = oblend
+                    oHotBrush.Blend = oblend
 
-                    g.FillPolygon(octowave, points)
+                    g.FillPolygon(oHotBrush, points)
 
                 End Using
 
@@ -271,7 +271,7 @@ Namespace Rendering
 
                 ' Inactive hover alpha peaks at 80 and follows the fade. At 255 it is 80; at 128
                 ' it is 40 (80 * 128 / 255 = 40.2).
-                Dim oHotTransparency2 As Integer = CInt(80 * oHotTransparency / _
+                Dim oInactiveHotTransparency As Integer = CInt(80 * oHotTransparency / _
                              255)
 
                 ' The hover look is also drawn while a fade animation reports a source, so a
@@ -291,13 +291,13 @@ Namespace Rendering
 
                     ' x * 255 \ 255 leaves each channel unchanged, so the tint is (255, 218, 78)
                     ' at the faded alpha.
-                    Using octowave As Brush = New SolidBrush(Color.FromArgb(oHotTransparency2, _
+                    Using oHotBrush As Brush = New SolidBrush(Color.FromArgb(oInactiveHotTransparency, _
                                                                             Color.FromArgb(255 * 255 \ 255, _
                                                                             218 * 255 \ 255, _
                                                                             78 * 255 \ 255)))
                         ' Both halves use the same CInt(Height / 2), so the lower fill starts on
                         ' the row where the upper one ends. For a height of 21, 10.5 rounds to 10.
-                        g.FillRectangle(octowave, _
+                        g.FillRectangle(oHotBrush, _
                                         New Rectangle(oButton.Bounds.Left + 3, _
                                                 CInt(oButton.Bounds.Top + (oButton.Bounds.Height / 2)), _
                                                     oButton.Bounds.Width - 6, CInt(oButton.Bounds.Height / 2)))
@@ -305,8 +305,8 @@ Namespace Rendering
 
                     ' The start colour is the tinted yellow and the end colour is Transparent, so
                     ' the factors 0, 1, 0 leave the sides coloured and the middle clear.
-                    Using octowave As LinearGradientBrush = New LinearGradientBrush(New Rectangle(oButton.Bounds.Left + 3, oButton.Bounds.Top, oButton.Bounds.Width - 6, CInt(oButton.Bounds.Height / 2)), _
-                                                                 Color.FromArgb(oHotTransparency2, _
+                    Using oHotBrush As LinearGradientBrush = New LinearGradientBrush(New Rectangle(oButton.Bounds.Left + 3, oButton.Bounds.Top, oButton.Bounds.Width - 6, CInt(oButton.Bounds.Height / 2)), _
+                                                                 Color.FromArgb(oInactiveHotTransparency, _
                                                                                 Color.FromArgb(255 * 255 \ 255, _
                                                                                 218 * 255 \ 255, _
                                                                                 78 * 255 \ 255)), _
@@ -315,8 +315,8 @@ Namespace Rendering
                         Dim oblend As Blend = New Blend(3)
                         oblend.Positions = New Single() {0.0F, 0.5F, 1.0F}
                         oblend.Factors = New Single() {0.0F, 1.0F, 0.0F}
-                        octowave.Blend = oblend
-                        g.FillRectangle(octowave, New Rectangle(oButton.Bounds.Left + 3, oButton.Bounds.Top, oButton.Bounds.Width - 6, CInt(oButton.Bounds.Height / 2)))
+                        oHotBrush.Blend = oblend
+                        g.FillRectangle(oHotBrush, New Rectangle(oButton.Bounds.Left + 3, oButton.Bounds.Top, oButton.Bounds.Width - 6, CInt(oButton.Bounds.Height / 2)))
                     End Using
 
                     ' The outline alpha follows the fade directly over 0 to 255, without scaling.
@@ -355,7 +355,7 @@ Namespace Rendering
 
                 g.SmoothingMode = SmoothingMode.AntiAlias
 
-                Using octowave As LinearGradientBrush = New LinearGradientBrush(oButton.Bounds, _
+                Using oHotBrush As LinearGradientBrush = New LinearGradientBrush(oButton.Bounds, _
                                                              System.Drawing.Color.FromArgb(253, 242, 213), _
                                                              System.Drawing.Color.FromArgb(251, 223, 158), _
                                                              LinearGradientMode.Vertical)
@@ -366,8 +366,8 @@ Namespace Rendering
                     Dim oblend As Blend = New Blend(4)
                     oblend.Factors = New Single() {0.8F, 0.0F, 1.0F, 0.3F}
                     oblend.Positions = New Single() {0.0F, 0.15F, 0.15F, 1.0F}
-                    octowave.Blend = oblend
-                    g.FillPolygon(octowave, points)
+                    oHotBrush.Blend = oblend
+                    g.FillPolygon(oHotBrush, points)
 
                 End Using
 

@@ -143,14 +143,14 @@ Namespace Global.Dalletro.Forms.DalletroForm
         ''' DrawTitleBar uses the same blend.
         ''' </summary>
         Public Sub DrawTitleBarBackGround(ByVal g As Graphics, ByVal oRect As Rectangle, ByVal bActive As Boolean) Implements IFormTheme.DrawTitleBarBackGround
-            Dim BendeDlg As New Blend(4)
-            With BendeDlg
+            Dim oTitleBarBlend As New Blend(4)
+            With oTitleBarBlend
                 .Factors = New Single() {0.0F, 0.4F, 1.0F, 0.0F}
                 .Positions = New Single() {0.0F, 0.3F, 0.3F, 1.0F}
             End With
 
             Using oTitleBarBrush As New System.Drawing.Drawing2D.LinearGradientBrush(oRect, If(bActive, oColorTable.ActiveTitleBarColor1, oColorTable.InactiveTitleBarColor1), If(bActive, oColorTable.ActiveTitleBarColor2, oColorTable.inactiveTitleBarColor2), System.Drawing.Drawing2D.LinearGradientMode.Vertical)
-                oTitleBarBrush.Blend = BendeDlg
+                oTitleBarBrush.Blend = oTitleBarBlend
                 g.FillRectangle(oTitleBarBrush, oRect)
             End Using
         End Sub
@@ -304,14 +304,14 @@ Namespace Global.Dalletro.Forms.DalletroForm
             ' Everything is drawn into an off-screen buffer the size of oRect and copied to g in
             ' one step by Render. If Render is skipped, nothing appears.
             Using Graph As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(g, oRect)
-                Dim BendDlg As New Blend(4)
-                With BendDlg
+                Dim oTitleBarBlend As New Blend(4)
+                With oTitleBarBlend
                     .Factors = New Single() {0.0F, 0.4F, 1.0F, 0.0F}
                     .Positions = New Single() {0.0F, 0.3F, 0.3F, 1.0F}
                 End With
 
                 Using oTitleBarBrush As New System.Drawing.Drawing2D.LinearGradientBrush(oRect, If(oForm.IsActive, oColorTable.ActiveTitleBarColor1, oColorTable.InactiveTitleBarColor1), If(oForm.IsActive, oColorTable.ActiveTitleBarColor2, oColorTable.inactiveTitleBarColor2), System.Drawing.Drawing2D.LinearGradientMode.Vertical)
-                    oTitleBarBrush.Blend = BendDlg
+                    oTitleBarBrush.Blend = oTitleBarBlend
                     Graph.Graphics.FillRectangle(oTitleBarBrush, oRect)
                 End Using
                 ' Draw the icon
