@@ -218,7 +218,7 @@ Namespace Widgets
       End If
 
       If Not String.IsNullOrEmpty(oRibbon.AppButton.QuickAccessKey) Then
-        Add(New KeyTip(CType(oRibbon.AppButton, WidgetBase).GetQuickAccessKeyBounds(), oRibbon.AppButton.Enabled, oRibbon.AppButton.QuickAccessKey, oRibbon.AppButton))
+        Add(New KeyTip(oRibbon.AppButton.GetQuickAccessKeyBounds(), oRibbon.AppButton.Enabled, oRibbon.AppButton.QuickAccessKey, oRibbon.AppButton))
       End If
 
       For Each qatWidget As WidgetBase In oRibbon.Qat.Children

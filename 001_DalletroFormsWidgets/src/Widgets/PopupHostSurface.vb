@@ -641,7 +641,7 @@ Namespace Widgets
                     ' the high word of WParam.
                     Dim oElem As PopupHostSurface = GetPopupHostSurfaceAtPosition(Cursor.Position)
                     If Not oElem Is Nothing AndAlso Not oElem.MainContainer Is Nothing Then
-                        CType(oElem.MainContainer, ContainerBase).OnMouseWheel(New MouseEventArgs(MouseButtons.None, 0, Cursor.Position.X, Cursor.Position.Y, m.WParam.ToInt32 >> 16))
+                        oElem.MainContainer.OnMouseWheel(New MouseEventArgs(MouseButtons.None, 0, Cursor.Position.X, Cursor.Position.Y, m.WParam.ToInt32 >> 16))
                     End If
                 Case Win32.WM_KEYDOWN, Win32.WM_SYSKEYDOWN
                     ' The virtual key is combined with the current modifier state before testing.

@@ -145,7 +145,7 @@ Namespace Widgets.Ribbon
                 End If
 
                 If Me.bRaiseClickOnMouseDown Then
-                    DirectCast(Me, WidgetBase).PerformClick()
+                    Me.PerformClick()
                 End If
 
                 ' The state changes to Pressed after the popup is opened and Click is raised.
