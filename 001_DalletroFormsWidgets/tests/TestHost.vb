@@ -16,13 +16,17 @@ Friend Module TestHost
         If oAnswerer IsNot Nothing Then Return
         oAnswerer = New System.Threading.Timer(Sub()
                                   For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                      If oForm.GetType().FullName.Contains("MessageBox") Then
-                                          oForm.BeginInvoke(New MethodInvoker(Sub()
-                                                                                  If oForm.DialogResult = DialogResult.None Then
-                                                                                      colAnsweredCaptions.Add(oForm.Text)
-                                                                                      oForm.DialogResult = DialogResult.No
-                                                                                  End If
-                                                                              End Sub))
+                                      ' A box whose window is not made yet, or already gone, is answered on a later tick.
+                                      If oForm.GetType().FullName.Contains("MessageBox") AndAlso oForm.IsHandleCreated Then
+                                          Try
+                                              oForm.BeginInvoke(New MethodInvoker(Sub()
+                                                                                      If oForm.DialogResult = DialogResult.None Then
+                                                                                          colAnsweredCaptions.Add(oForm.Text)
+                                                                                          oForm.DialogResult = DialogResult.No
+                                                                                      End If
+                                                                                  End Sub))
+                                          Catch ex As InvalidOperationException
+                                          End Try
                                       End If
                                   Next
                               End Sub, Nothing, 200, 200)

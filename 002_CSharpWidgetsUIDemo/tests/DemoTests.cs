@@ -31,8 +31,10 @@ namespace CSharpWidgetsUIDemo.Tests
 			if (oAnswerer != null) return;
 			oAnswerer = new System.Threading.Timer(_ => {
 				foreach (Form oForm in Application.OpenForms.Cast<Form>().ToArray())
-					if (oForm.GetType().FullName.Contains("MessageBox"))
-						oForm.BeginInvoke(new MethodInvoker(() => oForm.DialogResult = DialogResult.No));
+					// A box whose window is not made yet, or already gone, is answered on a later tick.
+					if (oForm.GetType().FullName.Contains("MessageBox") && oForm.IsHandleCreated)
+						try { oForm.BeginInvoke(new MethodInvoker(() => oForm.DialogResult = DialogResult.No)); }
+						catch (InvalidOperationException) { }
 			}, null, 200, 200);
 		}
 
