@@ -281,10 +281,7 @@ Public Class PopupTests
         Dim oWindow As ToolTipWindow = ToolTipWindowShown()
         Assert.Same(oTip, oWindow.ToolTip)
         ' Under Mono and a window manager, a new window can read (0,0) until the manager has placed it.
-        Dim oWatch As Stopwatch = Stopwatch.StartNew()
-        While oWindow.Location <> New Point(200, 220) AndAlso oWatch.ElapsedMilliseconds < 1000
-            Pump(10)
-        End While
+        PumpUntil(Function() oWindow.Location = New Point(200, 220))
         Assert.Equal(New Point(200, 220), oWindow.Location)
         Assert.False(oWindow.Size.IsEmpty)
         ' The owner stays the active form (under Mono the tip's window still gets the keyboard focus).

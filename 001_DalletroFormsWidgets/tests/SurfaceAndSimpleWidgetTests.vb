@@ -31,15 +31,6 @@ Public Class SurfaceAndSimpleWidgetTests
         Return Math.Abs(CInt(c.R) - c.G) < 8 AndAlso Math.Abs(CInt(c.G) - c.B) < 8
     End Function
 
-    ''' <summary>Runs the message loop, as the program's would, until fDone or two seconds.</summary>
-    Private Shared Sub PumpUntil(ByVal fDone As Func(Of Boolean))
-        Dim oWatch As Stopwatch = Stopwatch.StartNew()
-        While Not fDone() AndAlso oWatch.ElapsedMilliseconds < 2000
-            Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(5)
-        End While
-    End Sub
-
     Private Shared Function NewPanel(ByVal iWidth As Integer, ByVal iHeight As Integer, ByVal ParamArray oChildren As WidgetBase()) As Panel
         Dim oPanel As New Panel()
         oPanel.Font = oTextFont

@@ -32,6 +32,15 @@ Friend Module TestHost
                               End Sub, Nothing, 200, 200)
     End Sub
 
+    ''' <summary>Runs the message loop, as the program's would, until fDone or two seconds.</summary>
+    Friend Sub PumpUntil(ByVal fDone As Func(Of Boolean))
+        Dim oWatch As Stopwatch = Stopwatch.StartNew()
+        While Not fDone() AndAlso oWatch.ElapsedMilliseconds < 2000
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
+    End Sub
+
     ''' <summary>
     ''' A HostSurface on a shown form, its main container docked to fill, as the demo joins them.
     ''' </summary>
