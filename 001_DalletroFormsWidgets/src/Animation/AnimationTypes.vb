@@ -139,6 +139,7 @@ Namespace Animation
                     Case AnimationEvent.ScrollDown, AnimationEvent.ScrollUp
                         oSFW.ScrollV(iTo - iCurrentOffset)
                 End Select
+                iCurrentOffset = iTo
             Else
                 Select Case oAnimationSource
                     Case AnimationEvent.ScrollLeft, AnimationEvent.ScrollRight
