@@ -231,6 +231,7 @@ Namespace Global.Dalletro.Forms.Common
             g = Graphics.FromImage(oDestImage)
             g.DrawImage(oDestImage, New Rectangle(0, 0, oDestImage.Width, oDestImage.Height), 0, 0, oDestImage.Width, oDestImage.Height, GraphicsUnit.Pixel, oAttr)
             g.Dispose()
+            oAttr.Dispose()
 
 
             Return oDestImage
