@@ -83,9 +83,9 @@ Public Class DalletroForm
                     ControlBox = False
                 End If
                 oRibbon = value
-                oRibbon.SetForm(Me)
+                If Not oRibbon Is Nothing Then oRibbon.SetForm(Me)
 
-                If Not oRibbon.HostSurface Is Nothing Then
+                If Not oRibbon Is Nothing AndAlso Not oRibbon.HostSurface Is Nothing Then
                     ' HostSurface must be a HostSurfaceBase, or this cast throws.
                     DirectCast(oRibbon.HostSurface, Dalletro.Forms.Widgets.HostSurfaceBase).SetRibbon(oRibbon)
                 End If
