@@ -289,6 +289,7 @@ Namespace Global.Dalletro.Forms.DalletroForm
             e.Graphics.SetClip(oRect)
             e.Graphics.Clear(oColorTable.BackColor)
             e.Graphics.Clip = clip
+            clip.Dispose()
         End Sub
         Protected Sub DrawIcon(ByRef g As Graphics, ByRef oForm As DalletroForm)
             Using largerIcon As New Icon(oForm.Icon, New Size(16, 16))
@@ -416,7 +417,7 @@ Namespace Global.Dalletro.Forms.DalletroForm
 
             ' Only the hot button gets a background. Glyphs are drawn for every button.
             If bHot Then
-                Using gradBrush As New LinearGradientBrush(buttonRect, oColorTable.CaptionButtonHotColor1, oColorTable.CaptionButtonHotColor2, Drawing2D.LinearGradientMode.Vertical)
+                Using gradBrush As New LinearGradientBrush(buttonRect, If(bPressed, oColorTable.CaptionButtonPushedColor1, oColorTable.CaptionButtonHotColor1), If(bPressed, oColorTable.CaptionButtonPushedColor2, oColorTable.CaptionButtonHotColor2), Drawing2D.LinearGradientMode.Vertical)
                     Dim gradBlend As New Blend(4)
                     With gradBlend
                         .Factors = New Single() {0.0F, 0.4F, 1.0F, 0.0F}
@@ -434,7 +435,9 @@ Namespace Global.Dalletro.Forms.DalletroForm
                 g.DrawRectangle(Pens.White, rLine)
 
                 Using myPen As New Pen(oColorTable.CaptionButtonBorderColor)
-                    g.DrawPath(myPen, DrawingHelpers.GetRoundedRectPath(buttonRect, 2))
+                    Using borderPath As GraphicsPath = DrawingHelpers.GetRoundedRectPath(buttonRect, 2)
+                        g.DrawPath(myPen, borderPath)
+                    End Using
                 End Using
             End If
 
