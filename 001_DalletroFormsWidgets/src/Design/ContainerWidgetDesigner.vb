@@ -208,7 +208,7 @@ Class ContainerWidgetDesigner
                 w = dob.WidgetList(0)
                 oNewCont = CType(oWidget, Widgets.ContainerBase)
                 oContW = w.ParentContainer
-                If w IsNot Nothing AndAlso oNewCont IsNot Nothing AndAlso oContW IsNot Nothing Then
+                If w IsNot Nothing AndAlso oNewCont IsNot Nothing AndAlso oContW IsNot Nothing AndAlso w IsNot oNewCont AndAlso Not IsAncestor(w, oNewCont) Then
                     Dim oDT As System.ComponentModel.Design.DesignerTransaction
                     oDT = Me.oDesignerHost.CreateTransaction("Move Widget(s) " & w.ToString)
                     If oNewCont Is oContW Then
