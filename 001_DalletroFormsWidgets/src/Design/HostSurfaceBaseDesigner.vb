@@ -258,7 +258,7 @@ Public Class HostSurfaceBaseDesigner
         ' Only widgets get glyphs. Other selected components are skipped.
         For Each oBaseComponent As Component In oSelectionService.GetSelectedComponents
             oWidget = TryCast(oBaseComponent, WidgetBase)
-            If Not (oWidget Is Nothing) Then
+            If Not (oWidget Is Nothing) AndAlso Not (oWidget.GetDesigner Is Nothing) Then
                 oDesigner = oWidget.GetDesigner
                 bPrimary = oWidget Is oSelectionService.PrimarySelection
                 ' The flag lets the designer give the primary selection its own glyph set.
@@ -469,9 +469,9 @@ Public Class HostSurfaceBaseDesigner
             Dim oDesigner As WidgetBaseDesigner = oMouseDownedItem.GetDesigner
             If Not (oDesigner Is Nothing) Then
                 oDesigner.OnMouseUp()
-                ' The pressed widget is cleared only after its designer has handled the release.
-                oMouseDownedItem = Nothing
             End If
+            ' The pressed widget is cleared after its designer, if any, has handled the release.
+            oMouseDownedItem = Nothing
         End If
     End Sub
 
