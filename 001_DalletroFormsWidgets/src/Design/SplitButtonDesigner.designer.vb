@@ -106,9 +106,9 @@ Public Class SplitButtonDesigner
                 Try
                     Dim oPopup As Widgets.Popup = DirectCast(oWidget, Widgets.SplitButton).DropDown
 
-                    Me.oComponentChangeService.OnComponentChanging(oPopup, TypeDescriptor.GetProperties(Me.oButton)("RootWidget"))
+                    Me.oComponentChangeService.OnComponentChanging(oPopup, TypeDescriptor.GetProperties(oPopup)("RootWidget"))
                     oPopup.SetRelatedWidget(Nothing)
-                    Me.oComponentChangeService.OnComponentChanged(oPopup, TypeDescriptor.GetProperties(Me.oButton)("RootWidget"), Nothing, Nothing)
+                    Me.oComponentChangeService.OnComponentChanged(oPopup, TypeDescriptor.GetProperties(oPopup)("RootWidget"), Nothing, Nothing)
 
                     Me.oComponentChangeService.OnComponentChanging(Me.oButton, TypeDescriptor.GetProperties(Me.oButton)("SplitButtonStyle"))
                     Me.oButton.SplitButtonStyle = Widgets.SplitButtonStyle.None
