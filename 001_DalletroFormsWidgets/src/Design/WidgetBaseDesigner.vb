@@ -255,9 +255,11 @@ Namespace Design
 					' radius 3.
 					Dim oTextSize As Size = TextRenderer.MeasureText(CStr(oWidget.TabIndex), oFont)
 					Dim oRect As New Rectangle(oWidget.Bounds.Left + 1, oWidget.Bounds.Top + 1, oTextSize.Width, oTextSize.Height)
-					g.FillPath(SystemBrushes.Highlight, DrawingHelpers.GetRoundedRectPath(oRect, 3))
-					g.DrawPath(Pens.White, DrawingHelpers.GetRoundedRectPath(oRect, 3))
-					TextRenderer.DrawText(g, CStr(oWidget.TabIndex), oFont, oWidget.BoundsInSurface.Location, Color.White)
+					Using oPath As Drawing2D.GraphicsPath = DrawingHelpers.GetRoundedRectPath(oRect, 3)
+						g.FillPath(SystemBrushes.Highlight, oPath)
+						g.DrawPath(Pens.White, oPath)
+					End Using
+					TextRenderer.DrawText(g, CStr(oWidget.TabIndex), oFont, oRect.Location, Color.White)
 				End Using
 			End If
 		End Sub
