@@ -283,6 +283,8 @@ Public MustInherit Class HostSurfaceBase
             ' The surface owns the timer and the container and disposes both.
             Me.oTimerService.Dispose()
 
+            RemoveHandler ToolkitManager.GetInstance.RedrawNeeded, AddressOf RedrawNeeded
+
             If Me.oParentContainer IsNot Nothing Then
                 Me.oParentContainer.Dispose()
             End If
@@ -373,11 +375,11 @@ Public MustInherit Class HostSurfaceBase
         'and rediret it to the Widget Representation also called Client area.
         If m.Msg = Dalletro.Forms.Common.Win32.WM_NCHITTEST Then
             For Each oRedirector As INcMessageRedirector In Me.oNonClientMessagesRedirections
-                ' LParam carries screen coordinates. Point(Integer) takes X from the low word
-                ' and Y from the high word. The first redirector that claims the point wins.
+                ' LParam carries screen coordinates. X comes from the signed low word
+                ' and Y from the signed high word. The first redirector that claims the point wins.
                 ' HTTRANSPARENT makes Windows hit-test the window beneath in the same thread
                 ' instead.
-                If oRedirector.Redirect(Me.PointToClient(New Point(m.LParam.ToInt32()))) = True Then
+                If oRedirector.Redirect(Me.PointToClient(GetPointFromLParam(m.LParam))) = True Then
                     m.Result = New IntPtr(-1) '-1 = HTTRANSPARENT
                     Return
                 End If
@@ -386,7 +388,7 @@ Public MustInherit Class HostSurfaceBase
             'Additionally the Ribbon Menu chain will have the same behavior as the RedirectorManager present in the Host,
             'the Ribbon need to be evaluated before the Host Surface, in order to give priority to the ribbon.
             If Me.oRibbon IsNot Nothing Then
-                Dim oPointInClientCoordinates As Point = Me.PointToClient(New Point(m.LParam.ToInt32()))
+                Dim oPointInClientCoordinates As Point = Me.PointToClient(GetPointFromLParam(m.LParam))
                 ' Redirectors are checked first. Then only points on the ribbon chrome get the
                 ' default hit-test, and all others are transparent.
                 If Me.oRibbon.IsPointOnChrome(oPointInClientCoordinates) = False Then
@@ -398,6 +400,15 @@ Public MustInherit Class HostSurfaceBase
 
         MyBase.WndProc(m)
     End Sub
+
+    Friend Shared Function GetPointFromLParam(lParam As IntPtr) As Point
+        Dim lValue As Long = lParam.ToInt64()
+        Dim iX As Integer = CInt(lValue And &HFFFFL)
+        Dim iY As Integer = CInt((lValue >> 16) And &HFFFFL)
+        If iX > &H7FFF Then iX -= &H10000
+        If iY > &H7FFF Then iY -= &H10000
+        Return New Point(iX, iY)
+    End Function
 #End Region
 
 #Region "ISupportInitialize"

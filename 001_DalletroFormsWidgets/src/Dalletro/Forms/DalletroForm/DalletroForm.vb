@@ -491,9 +491,8 @@ Public Class DalletroForm
             Case Win32.WM_NCHITTEST ' Simuler la gestion du dimensionnement avec le bord de fenêtre caché
                 If (Me.UseSkin) Then
                     lpParam = m.LParam
-                    ' LParam packs screen coordinates. Point(Int32) splits them into the low and
-                    ' high words.
-                    oPt = PointToClient(New Drawing.Point(lpParam.ToInt32))
+                    ' LParam packs screen coordinates in its signed low and high words.
+                    oPt = PointToClient(Dalletro.Forms.Widgets.HostSurfaceBase.GetPointFromLParam(lpParam))
                     m.Result = New IntPtr(Theme.GetHitTest(oPt, Me, Me.ClientRectangle))
                     Return
                 End If
