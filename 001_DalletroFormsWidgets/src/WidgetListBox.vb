@@ -35,8 +35,8 @@ Friend NotInheritable Class WidgetListBox
             DirectCast((aItems.GetType.GetCustomAttributes(
                 GetType(ToolboxBitmapAttribute), False)), ToolboxBitmapAttribute())
 
-                ' Text starts 16 pixels in whether or not an icon was found.
-                tab = 16
+                ' Text starts 18 pixels in whether or not an icon was found.
+                tab = 18
 
                 If attrib.Length > 0 Then
                     imgNext = CType(attrib(0).GetImage(aItems.GetType), Bitmap)
@@ -44,6 +44,7 @@ Friend NotInheritable Class WidgetListBox
                     e.Graphics.DrawImage(imgNext,
                                          e.Bounds.X + 2,
                                          e.Bounds.Y + 2, 16, 16)
+                    imgNext.Dispose()
                 End If
 
                 ' The background is filled only behind the text area, leaving one pixel at the top
