@@ -319,14 +319,17 @@ Friend Class PopupDesigner
     End Sub
 
     Protected Overridable Sub PaintPopupButton(ByVal g As System.Drawing.Graphics)
-        Dim buttonWidget As Bitmap = CType(Bitmap.FromStream(
-            GetType(EmptyMarker).Assembly.GetManifestResourceStream(StringDecryptor.GetString(262913324))), Bitmap)
+        Using resourceStream As System.IO.Stream =
+            GetType(EmptyMarker).Assembly.GetManifestResourceStream(StringDecryptor.GetString(262913324))
+            Using buttonWidget As Bitmap = CType(Bitmap.FromStream(resourceStream), Bitmap)
 
-        ' Middle of the strip minus 5, e.g. left 0 and width 100 give x 45.
-        Dim locationX As Integer =
-            CInt(Me.GetAddWidgetButtonRectangle.Left + Me.GetAddWidgetButtonRectangle.Width / 2 - 5)
-        g.DrawImageUnscaled(buttonWidget,
-                            locationX, Me.GetAddWidgetButtonRectangle.Top + 5)
+                ' Middle of the strip minus 5, e.g. left 0 and width 100 give x 45.
+                Dim locationX As Integer =
+                    CInt(Me.GetAddWidgetButtonRectangle.Left + Me.GetAddWidgetButtonRectangle.Width / 2 - 5)
+                g.DrawImageUnscaled(buttonWidget,
+                                    locationX, Me.GetAddWidgetButtonRectangle.Top + 5)
+            End Using
+        End Using
     End Sub
 
     Protected Friend Overrides Sub OnMouseDown(ByVal pt As System.Drawing.Point)
