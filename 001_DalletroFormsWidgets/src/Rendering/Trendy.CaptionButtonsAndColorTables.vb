@@ -52,7 +52,9 @@ Namespace Rendering
                 ' The rounded border goes last, on the outer rectangle, so it sits over both the
                 ' fill and the highlight.
                 Using V1 As New Pen(oColorTable.CaptionButtonBorderColor)
-                    g.DrawPath(V1, Dalletro.Forms.Common.DrawingHelpers.GetRoundedRectPath(oRect, 2))
+                    Using oPath As Drawing2D.GraphicsPath = Dalletro.Forms.Common.DrawingHelpers.GetRoundedRectPath(oRect, 2)
+                        g.DrawPath(V1, oPath)
+                    End Using
                 End Using
             ElseIf (oButton.IsHot()) Then
                 Dim oTempRect As Rectangle = oRect
@@ -64,14 +66,16 @@ Namespace Rendering
                     oBlend.Factors = New Single() {0, 0.4F, 1, 0}
                     oBlend.Positions = New Single() {0, 0.5F, 0.5F, 1}
                     oBrush.Blend = oBlend
-                    g.FillRectangle(oBrush, oTempRect)
+                    g.FillRectangle(oBrush, oRect)
                 End Using
                 Using v As New Pen(Color.FromArgb(100, Color.White))
                     g.DrawRectangle(v, oTempRect)
                 End Using
 
                 Using V1 As New Pen(oColorTable.CaptionButtonBorderColor)
-                    g.DrawPath(V1, Dalletro.Forms.Common.DrawingHelpers.GetRoundedRectPath(oRect, 2))
+                    Using oPath As Drawing2D.GraphicsPath = Dalletro.Forms.Common.DrawingHelpers.GetRoundedRectPath(oRect, 2)
+                        g.DrawPath(V1, oPath)
+                    End Using
                 End Using
             End If
 
