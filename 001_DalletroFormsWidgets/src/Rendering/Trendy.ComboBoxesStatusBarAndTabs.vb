@@ -325,7 +325,9 @@ Partial Public Class Trendy
                 Dim _ShadowGraphics As Graphics = Graphics.FromImage(bShadowBmp)
 
                 _ShadowGraphics.FillRectangle(_brush, New Rectangle(0, 0, 6, 6))
+                _ShadowGraphics.Dispose()
             End Using
+            gpath.Dispose()
 
             bShadowBmp.RotateFlip(RotateFlipType.RotateNoneFlipX)
             oGraphics.DrawImage(bShadowBmp, oButton.Bounds.Right - 6, oButton.Bounds.Top + 2)
