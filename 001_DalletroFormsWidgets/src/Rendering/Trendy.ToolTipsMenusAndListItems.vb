@@ -173,7 +173,7 @@ Partial Public Class Trendy
         Dim DescriptionSize As Size = New Size(System.Math.Max(200, HeaderTextSize.Width + 20) - ImageSize.Width - 10, 0)
 
         If (Not (String.IsNullOrEmpty(oTip.Description))) Then
-            TextRenderer.DrawText(g, oTip.Description, SystemFonts.DefaultFont, New Rectangle(ImageSize.Width + 6, HeaderTextSize.Height + 5, oRect.Width - ImageSize.Width + 6, oRect.Height), oColor, TextFormatFlags.WordBreak)
+            TextRenderer.DrawText(g, oTip.Description, SystemFonts.DefaultFont, New Rectangle(ImageSize.Width + 6, HeaderTextSize.Height + 5, DescriptionSize.Width, oRect.Height), oColor, TextFormatFlags.WordBreak)
         End If
 
 
@@ -221,9 +221,13 @@ Partial Public Class Trendy
         Dim oPath As GraphicsPath
 
         oPath = New GraphicsPath
-        oPath.AddPolygon(RoundRectanglePoints)
+        Try
+            oPath.AddPolygon(RoundRectanglePoints)
 
-        Return New Region(oPath)
+            Return New Region(oPath)
+        Finally
+            oPath.Dispose()
+        End Try
 
     End Function
 
