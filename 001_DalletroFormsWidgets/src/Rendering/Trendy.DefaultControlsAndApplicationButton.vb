@@ -69,6 +69,7 @@ Namespace Rendering
                     Dim oBlend As Blend = New Blend(4)
                     oBlend.Factors = New Single() {0, 0.3, 1, 0.8}
                     oBlend.Positions = New Single() {0, 0.5, 0.5, 1}
+                    oBrush.Blend = oBlend
                     g.FillRectangle(oBrush, oRect)
                 End Using
                 ' This overlay goes from transparent to half-white, which lightens the bar toward
