@@ -373,7 +373,7 @@ Namespace Rendering
 
                 Using oBorderPen As New System.Drawing.Pen(System.Drawing.Color.FromArgb(204, 192, 160))
 
-                    g.DrawLines(Me.oBorderPen, points)
+                    g.DrawLines(oBorderPen, points)
 
                 End Using
 
