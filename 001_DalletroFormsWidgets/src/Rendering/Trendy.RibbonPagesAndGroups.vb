@@ -277,7 +277,9 @@ Partial Public Class Trendy
                 Dim rcGlpyhbox As New Rectangle(CInt(oGroup.Bounds.Left + (oGroup.Bounds.Width - 30) / 2), oGroup.Bounds.Top + 7, 30, 30)
                 '可以绘制完整的圆角矩形
                 g.SmoothingMode = SmoothingMode.AntiAlias
-                g.DrawPath(oBorderPen, DrawingHelpers.GetRoundedRectPath(rcGlpyhbox, 4))
+                Using ptGlyph As GraphicsPath = DrawingHelpers.GetRoundedRectPath(rcGlpyhbox, 4)
+                    g.DrawPath(oBorderPen, ptGlyph)
+                End Using
                 g.SmoothingMode = SmoothingMode.HighSpeed
 
                 ' Cutting 6 px from the height centers the image in the upper 24 px of the box.
