@@ -184,7 +184,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                 Next
 
                 For Each cmd As MenuCommand In commandList
-                    If MCS.FindCommand(cmd.CommandID) Is Nothing Then
+                    If cmd IsNot Nothing AndAlso MCS.FindCommand(cmd.CommandID) Is Nothing Then
                         MCS.AddCommand(cmd)
                     End If
                 Next
@@ -313,7 +313,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
         MCS = DirectCast(sp.GetService(GetType(IMenuCommandService)), IMenuCommandService)
         If MCS IsNot Nothing Then
             For Each disableCommand As MenuCommand In commandList
-                If MCS.FindCommand(disableCommand.CommandID) IsNot Nothing Then
+                If disableCommand IsNot Nothing AndAlso MCS.FindCommand(disableCommand.CommandID) IsNot Nothing Then
                     ' Removes whatever instance the service currently holds for this ID.
                     MCS.RemoveCommand(MCS.FindCommand(disableCommand.CommandID))
                 End If
@@ -375,7 +375,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 vd.NotifyPropertyChanging(item, TypeDescriptor.GetProperties(item)("Location"))
                                 Dim ov As Point = item.Location
                                 item.Left = primaryWidget.Left
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, primaryWidget.Location)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, item.Location)
                             End If
                         Next
                     Case StandardCommands.AlignVerticalCenters.ID
@@ -388,7 +388,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 ' item Width 30 give 100 + 40 - 15 = 125. CInt rounds a .5 result
                                 ' to the even integer, so 125.5 becomes 126.
                                 item.Left = CInt(primaryWidget.Left + primaryWidget.Width / 2 - item.Width / 2)
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, primaryWidget.Location)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, item.Location)
                             End If
                         Next
                     Case StandardCommands.AlignRight.ID
@@ -400,7 +400,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 ' Right edges match: primary Bounds.Right 180 with item Width 30
                                 ' gives Left 150.
                                 item.Left = primaryWidget.Bounds.Right - item.Width
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, primaryWidget.Location)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, item.Location)
                             End If
                         Next
                     Case StandardCommands.AlignBottom.ID
@@ -412,7 +412,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 ' Bottom edges match: primary Bounds.Bottom 120 with item Height
                                 ' 20 gives Top 100.
                                 item.Top = primaryWidget.Bounds.Bottom - item.Height
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, primaryWidget.Location)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, item.Location)
                             End If
                         Next
                     Case StandardCommands.AlignTop.ID
@@ -422,7 +422,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 vd.NotifyPropertyChanging(item, TypeDescriptor.GetProperties(item)("Location"))
                                 Dim ov As Point = item.Location
                                 item.Top = primaryWidget.Top
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, primaryWidget.Location)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, item.Location)
                             End If
                         Next
                     Case StandardCommands.AlignHorizontalCenters.ID
@@ -434,7 +434,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 ' Vertical centers coincide, computed and rounded the same way as
                                 ' the horizontal case above.
                                 item.Top = CInt(primaryWidget.Top + primaryWidget.Height / 2 - item.Height / 2)
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, primaryWidget.Location)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Location"), ov, item.Location)
                             End If
                         Next
                     Case StandardCommands.SizeToControlHeight.ID
@@ -444,7 +444,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 vd.NotifyPropertyChanging(item, TypeDescriptor.GetProperties(item)("Size"))
                                 Dim ov As Size = item.Size
                                 item.Height = primaryWidget.Height
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Size"), ov, primaryWidget.Size)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Size"), ov, item.Size)
                             End If
                         Next
                     Case StandardCommands.SizeToControl.ID
@@ -454,7 +454,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 vd.NotifyPropertyChanging(item, TypeDescriptor.GetProperties(item)("Size"))
                                 Dim ov As Size = item.Size
                                 item.Size = primaryWidget.Size
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Size"), ov, primaryWidget.Size)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Size"), ov, item.Size)
                             End If
                         Next
                     Case StandardCommands.SizeToControlWidth.ID
@@ -464,7 +464,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                                 vd.NotifyPropertyChanging(item, TypeDescriptor.GetProperties(item)("Size"))
                                 Dim ov As Size = item.Size
                                 item.Width = primaryWidget.Width
-                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Size"), ov, primaryWidget.Size)
+                                vd.NotifyPropertyChanged(item, TypeDescriptor.GetProperties(item)("Size"), ov, item.Size)
                             End If
                         Next
                 End Select
@@ -497,7 +497,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
 
         ' try get the selected component
         If ss IsNot Nothing Then
-            drawContainer_FirstSelectedWidget = DirectCast(ss.PrimarySelection, WidgetBase)
+            drawContainer_FirstSelectedWidget = TryCast(ss.PrimarySelection, WidgetBase)
         Else
             ss = Nothing
         End If
@@ -513,7 +513,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
             ' container does.
             Dim targetContainer As ContainerBase = TryCast(drawContainer_FirstSelectedWidget, ContainerBase)
             If targetContainer Is Nothing Then
-                If drawContainer_FirstSelectedWidget.ParentContainer IsNot Nothing Then
+                If drawContainer_FirstSelectedWidget IsNot Nothing AndAlso drawContainer_FirstSelectedWidget.ParentContainer IsNot Nothing Then
                     targetContainer = drawContainer_FirstSelectedWidget.ParentContainer
                 End If
             Else
@@ -529,12 +529,16 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                 If vd IsNot Nothing Then
                     Dim ov As Point = drawContainer_CurrentlyDrawnWidget.Location
                     vd.NotifyPropertyChanging(drawContainer_CurrentlyDrawnWidget, TypeDescriptor.GetProperties(drawContainer_CurrentlyDrawnWidget)("Location"))
+                    Dim ot As String = drawContainer_CurrentlyDrawnWidget.Text
+                    vd.NotifyPropertyChanging(drawContainer_CurrentlyDrawnWidget, TypeDescriptor.GetProperties(drawContainer_CurrentlyDrawnWidget)("Text"))
                     drawContainer_CurrentlyDrawnWidget.Text = drawContainer_CurrentlyDrawnWidget.Site.Name
+                    vd.NotifyPropertyChanged(drawContainer_CurrentlyDrawnWidget, TypeDescriptor.GetProperties(drawContainer_CurrentlyDrawnWidget)("Text"), ot, drawContainer_CurrentlyDrawnWidget.Text)
                     targetContainer.Add(drawContainer_CurrentlyDrawnWidget)
                     ' The offset is applied after Add, so it moves the widget within the target: a
                     ' location of (20, 30) becomes (30, 40).
                     drawContainer_CurrentlyDrawnWidget.Left += 10
                     drawContainer_CurrentlyDrawnWidget.Top += 10
+                    vd.NotifyPropertyChanged(drawContainer_CurrentlyDrawnWidget, TypeDescriptor.GetProperties(drawContainer_CurrentlyDrawnWidget)("Location"), ov, drawContainer_CurrentlyDrawnWidget.Location)
                 End If
                 If ss IsNot Nothing Then
                     ' Selecting the new widget fires the selection events, which re-evaluate the
@@ -618,7 +622,7 @@ Friend NotInheritable Class WidgetMenuCommandHandler
                             End If
                     End Select
                     ' Repaints the parent container after any of the cases.
-                    w.ParentContainer.Invalidate()
+                    If w.ParentContainer IsNot Nothing Then w.ParentContainer.Invalidate()
                 End If
             End If
         End If
@@ -639,8 +643,8 @@ Friend NotInheritable Class WidgetMenuCommandHandler
     ''' Here we need logic to detect when the last form in our project gets closed
     ''' </summary>
     Private Sub OnComponentRemoved(ByVal sender As Object, ByVal e As ComponentEventArgs)
-        ' Teardown runs once no HostSurfaceBase remains in the host's container and a handler is
-        ' still registered.
+        ' Teardown runs once no HostSurfaceBase remains in the host's container, in every
+        ' handler instance.
         Dim allformsClosed As Boolean = True
         For Each c As IComponent In sd.Container.Components
             If TypeOf c Is HostSurfaceBase Then
@@ -649,13 +653,13 @@ Friend NotInheritable Class WidgetMenuCommandHandler
             End If
         Next
 
-        If allformsClosed = True AndAlso DirectCast(sd.GetService(GetType(WidgetMenuCommandHandler)), WidgetMenuCommandHandler) IsNot Nothing Then
+        If allformsClosed = True Then
             ' This must run before MenuCommandSet_Dispose, which sets to Nothing the two lists
             ' that OnDisableMenuItems iterates.
             OnDisableMenuItems()
             MenuCommandSet_Dispose()
-            ' Unregistering last means a later removal finds no handler registered and skips this
-            ' teardown.
+            ' Unregistering last; this instance has unhooked its events, so it runs this teardown
+            ' only once.
             DirectCast(sd, IServiceContainer).RemoveService(GetType(WidgetMenuCommandHandler))
         End If
     End Sub
