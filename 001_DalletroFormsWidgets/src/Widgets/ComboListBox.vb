@@ -36,7 +36,7 @@ Namespace Widgets
             If e.X < oVScrollBar.BoundsInSurface.Left Then
                 Dim index As Integer = Me.GetIndexAtPoint(New Point(e.X, e.Y))
                 ' Repaints only when the hovered index differs from the current selection.
-                If oSelectedIndices.Count < 1 OrElse index <> oSelectedIndices(0) Then
+                If index < Me.GetItemCount AndAlso (oSelectedIndices.Count < 1 OrElse index <> oSelectedIndices(0)) Then
                     oSelectedIndices.Clear()
                     oSelectedIndices.Add(index)
                     Invalidate()
