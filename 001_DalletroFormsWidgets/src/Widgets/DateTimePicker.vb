@@ -35,7 +35,7 @@ Public Class DateTimePicker
     End Sub
 
 
-    <Bindable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
+    <Bindable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
     Public Property SelectedDate() As Date
         Get
             Return oDate
