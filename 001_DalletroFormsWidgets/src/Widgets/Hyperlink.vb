@@ -68,9 +68,9 @@ Namespace Widgets
       If Font.Underline <> underline Then
 
         If underline Then
-          fnt = New Font(Font, FontStyle.Underline)
+          fnt = New Font(Font, Font.Style Or FontStyle.Underline)
         Else
-          fnt = New Font(Font, FontStyle.Regular)
+          fnt = New Font(Font, Font.Style And Not FontStyle.Underline)
         End If
 
         If Font IsNot Nothing Then
@@ -82,6 +82,7 @@ Namespace Widgets
                                   TextFormatFlags.PreserveGraphicsTranslateTransform Or TextFormatFlags.PreserveGraphicsClipping)
           End If
         End If
+        fnt.Dispose()
 
       Else
         If Font IsNot Nothing Then
