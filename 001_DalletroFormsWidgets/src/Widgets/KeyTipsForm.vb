@@ -63,7 +63,9 @@ Namespace Widgets
       Dim oldRegion As System.Drawing.Region = Me.Region
       ' The old region is disposed only after the new one is assigned, so the control never holds
       ' a disposed region.
-      Me.Region = New System.Drawing.Region(BuildRegionPath())
+      Using path As GraphicsPath = BuildRegionPath()
+        Me.Region = New System.Drawing.Region(path)
+      End Using
       If oldRegion IsNot Nothing Then
         oldRegion.Dispose()
       End If
