@@ -99,7 +99,7 @@ Public Class Label
     Public Overrides Sub SetBoundsCore(ByVal _X As Integer, ByVal _Y As Integer, ByVal _Width As Integer, ByVal _Height As Integer, ByVal oSpecified As System.Windows.Forms.BoundsSpecified)
         If (bAutoSize = True) Then
             Dim oMasked As BoundsSpecified = oSpecified
-            oMasked = oMasked Or Not BoundsSpecified.Size
+            oMasked = oMasked And Not BoundsSpecified.Size
             If (oMasked = BoundsSpecified.None) Then
                 Return
             End If
@@ -151,7 +151,7 @@ Public Class Label
     Protected Overrides Sub InternalLayout(ByVal g As Graphics)
         If bAutoSize AndAlso oDock = DockStyle.None AndAlso (oContainer Is Nothing OrElse Not oContainer.ChildrenLayoutImposed) Then
             Dim oPrefered As Size = GetPreferedSize(g)
-            If oPrefered <> oBounds.Size Then SetBoundsCore(oBounds.X, oBounds.Y, oPrefered.Width, oPrefered.Height, BoundsSpecified.Size)
+            If oPrefered <> oBounds.Size Then MyBase.SetBoundsCore(oBounds.X, oBounds.Y, oPrefered.Width, oPrefered.Height, BoundsSpecified.Size)
         End If
         MyBase.InternalLayout(g)
 
