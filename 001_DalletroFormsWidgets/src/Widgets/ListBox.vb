@@ -162,7 +162,16 @@ Public Class ListBox
         Set(ByVal value As Object)
             If (oDataSource IsNot value) Then
                 If (value Is Nothing) Then
+                    If (oDataManager IsNot Nothing) Then
+                        RemoveHandler oDataManager.ListChanged, AddressOf OnListChanged
+                        RemoveHandler oDataManager.PositionChanged, AddressOf OnPositionChanged
+                        oDataManager = Nothing
+                    End If
+                    oDataSource = Nothing
+                    bIsDataBound = False
+                    oSelectedIndices.Clear()
                     DisplayMember = String.Empty
+                    UpdateAllData()
                 Else
                     ' Only lists can back a CurrencyManager. Any other type is rejected before the
                     ' data source is stored.
@@ -173,6 +182,7 @@ Public Class ListBox
                         Throw New ArgumentException("Invalid assignment")
                     End If
                 End If
+                RaiseEvent DataSourceChanged(Me, EventArgs.Empty)
             End If
         End Set
     End Property
@@ -191,7 +201,7 @@ Public Class ListBox
             End If
 
             Dim oNewDisplayMember As BindingMemberInfo = New BindingMemberInfo(value)
-            If (oNewDisplayMember.Equals(DisplayMember) = False) Then
+            If (oNewDisplayMember.Equals(oDisplayMember) = False) Then
                 oDisplayMember = oNewDisplayMember
                 UpdateDataBinding()
 
@@ -277,6 +287,7 @@ Public Class ListBox
         Set(ByVal value As Integer)
             If (iItemHeight <> value) Then
                 iItemHeight = value
+                RefreshScrollbars()
                 Invalidate()
             End If
         End Set
@@ -300,10 +311,14 @@ Public Class ListBox
     ''' </summary>
     Protected Overrides Sub Dispose(ByVal disposing As System.Boolean)
         MyBase.Dispose(disposing)
-        ' Both handlers are detached so that the item collection and the scrollbar no longer call
-        ' back into a disposed list box.
+        ' The handlers are detached so that the item collection, the scrollbar and the currency
+        ' manager no longer call back into a disposed list box.
         RemoveHandler oItems.ContentChanged, AddressOf ListChanged
         RemoveHandler oVScrollBar.ValueChanged, AddressOf OnVScroll
+        If (oDataManager IsNot Nothing) Then
+            RemoveHandler oDataManager.ListChanged, AddressOf OnListChanged
+            RemoveHandler oDataManager.PositionChanged, AddressOf OnPositionChanged
+        End If
     End Sub
 
     ''' <summary>
@@ -331,6 +346,9 @@ Public Class ListBox
     ''' The List has changed.
     ''' </summary>
     Protected Sub ListChanged(ByVal sender As Object, ByVal e As CollectionChangeEventArgs)
+        For i As Integer = oSelectedIndices.Count - 1 To 0 Step -1
+            If (oSelectedIndices(i) >= GetItemCount()) Then oSelectedIndices.RemoveAt(i)
+        Next i
         RefreshScrollbars()
         Invalidate()
     End Sub
@@ -447,8 +465,8 @@ Public Class ListBox
         If (iIndex < GetItemCount()) Then
             If (iIndex < oVScrollBar.Value) Then
                 oVScrollBar.Value = iIndex
-            ElseIf (iIndex > oVScrollBar.Value + GetDisplayableItems()) Then
-                oVScrollBar.Value = iIndex - GetDisplayableItems()
+            ElseIf (iIndex >= oVScrollBar.Value + GetDisplayableItems()) Then
+                oVScrollBar.Value = iIndex - GetDisplayableItems() + 1
             End If
         End If
     End Sub
@@ -575,14 +593,14 @@ Public Class ListBox
         If (oSelectedIndices.Count > 0) Then
             If (bIsDataBound = True) Then
                 If (String.IsNullOrEmpty(oDisplayMember.BindingMember) = True) Then
-                    ' CStr converts the item directly. An empty string is returned when nothing is
-                    ' selected.
-                    Return (CStr(GetItem(oSelectedIndices.Item(0))))
+                    ' Convert.ToString converts the item directly. An empty string is returned when
+                    ' nothing is selected.
+                    Return (Convert.ToString(GetItem(oSelectedIndices.Item(0))))
                 Else
-                    Return (CStr(GetItemProperty(GetItem(oSelectedIndices.Item(0)), DisplayMember)))
+                    Return (Convert.ToString(GetItemProperty(GetItem(oSelectedIndices.Item(0)), DisplayMember)))
                 End If
             Else
-                Return (CStr(GetItem(oSelectedIndices.Item(0))))
+                Return (Convert.ToString(GetItem(oSelectedIndices.Item(0))))
             End If
         End If
         Return (String.Empty)
@@ -657,8 +675,10 @@ Public Class ListBox
         ' single row and scrolls it into view.
         If (oDataManager IsNot Nothing) Then
             oSelectedIndices.Clear()
-            oSelectedIndices.Add(oDataManager.Position)
-            EnsureIndexVisible(oDataManager.Position)
+            If (oDataManager.Position >= 0) Then
+                oSelectedIndices.Add(oDataManager.Position)
+                EnsureIndexVisible(oDataManager.Position)
+            End If
             Invalidate()
         End If
     End Sub
