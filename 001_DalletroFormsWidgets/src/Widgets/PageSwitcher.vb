@@ -209,9 +209,9 @@ Public Class PageSwitcher
             If Not oTransition.OldPage Is Nothing Then
 
                 oSaveMatrix = e.Graphics.Transform
-                e.Graphics.TranslateTransform(-iCurrentOffset, oBounds.Y)
+                e.Graphics.TranslateTransform(oBounds.X - iCurrentOffset, oBounds.Y)
 
-                oActivePage.OnPaint(e)
+                oTransition.OldPage.OnPaint(e)
 
                 e.Graphics.Transform = oSaveMatrix
 
@@ -220,9 +220,9 @@ Public Class PageSwitcher
             If Not oTransition.NewPage Is Nothing Then
 
                 oSaveMatrix = e.Graphics.Transform
-                e.Graphics.TranslateTransform(-iCurrentOffset + oBounds.Width, oBounds.Y)
+                e.Graphics.TranslateTransform(oBounds.X - iCurrentOffset + oBounds.Width, oBounds.Y)
 
-                oActivePage.OnPaint(e)
+                oTransition.NewPage.OnPaint(e)
 
                 e.Graphics.Transform = oSaveMatrix
 
