@@ -251,7 +251,7 @@ Public Class PictureBox
 
     End Property
 
-    <DefaultValue(GetType(Boolean), "False")> _
+    <DefaultValue(GetType(Boolean), "True")> _
     Public Property ShowShadow() As Boolean
 
         Get
