@@ -79,7 +79,7 @@ Namespace Widgets
             End Set
         End Property
 
-        <DefaultValue(GetType(Integer), "true")> _
+        <DefaultValue(GetType(Boolean), "true")> _
         Public Property ShowPercentage() As Boolean
             Get
                 Return bShowPercentage
