@@ -104,8 +104,8 @@ Namespace Widgets.Ribbon
         ''' <see cref="Widget.OnDrawForeground">OnDrawForeground</see>
         ''' <remarks></remarks>
         Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
-            ' The text starts at a fixed x of 38, whatever oBounds.Left is.
-            TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, New Point(38, oBounds.Top + 11), e.Renderer.DarkForeColor, TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform)
+            ' The text starts 38 px in from the item's left edge.
+            TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, New Point(oBounds.Left + 38, oBounds.Top + 11), e.Renderer.DarkForeColor, TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform)
 
             If Not oImage Is Nothing Then
                 ' The image is 16 px square, 3 px in from the item's top-left corner.
