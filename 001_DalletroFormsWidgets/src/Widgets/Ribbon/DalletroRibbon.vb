@@ -26,11 +26,16 @@ Namespace Widgets.Ribbon
                 Return oParentContainer
             End Get
             Set(ByVal value As ContainerBase)
+                If Not oRibbon Is Nothing Then
+                    RemoveHandler oRibbon.HeightChanged, AddressOf OnProperRibbonHeightChanged
+                End If
                 oParentContainer = value
                 ' The value must be a Ribbon; CType fails for other container types. HeightChanged
                 ' keeps the surface height in step with the ribbon.
                 oRibbon = CType(value, Ribbon)
-                oParentContainer.HostSurface = Me
+                If Not oParentContainer Is Nothing Then
+                    oParentContainer.HostSurface = Me
+                End If
                 If Not oRibbon Is Nothing Then
                     AddHandler oRibbon.HeightChanged, AddressOf OnProperRibbonHeightChanged
                 End If
