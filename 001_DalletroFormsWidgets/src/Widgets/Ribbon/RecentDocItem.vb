@@ -71,8 +71,8 @@ Namespace Widgets.Ribbon
         ''' <see cref="Widget.OnDrawForeground">OnDrawForeground</see>
         ''' <remarks></remarks>
         Protected Overrides Sub OnDrawForeground(ByVal e As PaintWidgetArgs)
-            ' The text is drawn 3 px from x 0, not from oBounds.Left.
-            TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, New Point(3, oBounds.Top + 2), e.Renderer.DarkForeColor, TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform)
+            ' The text is drawn 3 px from oBounds.Left.
+            TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, New Point(oBounds.Left + 3, oBounds.Top + 2), e.Renderer.DarkForeColor, TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform)
         End Sub
     End Class
 End Namespace
