@@ -74,11 +74,13 @@ Public Class RecentDocumentsList
         Next
         Me.oChildren.RemoveRange(Me.GetContentWidgets)
 
-        For Each info As RecentDocument In Me.oDocuments
-            Dim item As RecentDocItem = New RecentDocItem(info)
-            Me.Add(item)
-            AddHandler item.Click, AddressOf Me.OnButtonClick
-        Next
+        If Me.oDocuments IsNot Nothing Then
+            For Each info As RecentDocument In Me.oDocuments
+                Dim item As RecentDocItem = New RecentDocItem(info)
+                Me.Add(item)
+                AddHandler item.Click, AddressOf Me.OnButtonClick
+            Next
+        End If
 
     End Sub
 
