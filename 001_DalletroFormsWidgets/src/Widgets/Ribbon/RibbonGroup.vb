@@ -777,7 +777,7 @@ Namespace Widgets.Ribbon
         End Function
 
         Protected Friend Overrides Function GetWidgetAtInclude(ByVal iX As Integer, ByVal iY As Integer) As WidgetBase
-            If oBounds.Contains(iX, iY) Then
+            If BoundsInSurface.Contains(iX, iY) Then
                 If oActivePage IsNot Nothing Then
                     Return oActivePage.GetWidgetAtInclude(iX, iY)
                 Else
