@@ -61,6 +61,9 @@ Namespace Widgets
 
             Me.Value = 0
 
+            oFirstArrow.Enabled = iValue > iMinimum
+            oLastArrow.Enabled = iValue < iMaximum - iLargeChange
+
             AddHandler oFirstArrow.Click, AddressOf OnArrowClicked
             AddHandler oLastArrow.Click, AddressOf OnArrowClicked
         End Sub
