@@ -153,6 +153,7 @@ Namespace Widgets
 
 			If Me.bMouseDown Then
 				Dim iLastPos As Integer = Me.Top
+				Dim iLastLeft As Integer = Me.Left
 				' The delta is taken from the stored point, not from the mouse-down point, because
 				' the thumb itself moves under the cursor.
 				Me.oScrollBar.OnThumbMoved(New Point(e.X - oMouseLastPos.X, e.Y - oMouseLastPos.Y))
@@ -160,6 +161,7 @@ Namespace Widgets
 				' so a clamped move keeps the rest pending. For example, stored Y 10, mouse at 18
 				' and thumb moved only 5 gives stored Y 15, leaving 3 px for the next move.
 				Me.oMouseLastPos.Y = Me.oMouseLastPos.Y + (Me.Top - iLastPos)
+				Me.oMouseLastPos.X = Me.oMouseLastPos.X + (Me.Left - iLastLeft)
 			End If
 		End Sub
 
