@@ -358,7 +358,7 @@ Namespace Widgets
                 If Not IsFixedWidget(oCurrentItem) Then
                     ' The active tab is held back and drawn after the loop so it overlaps its
                     ' neighbours.
-                    If TypeOf oCurrentItem Is TabButton AndAlso CType(oCurrentItem, TabButton).IsActive Then
+                    If bDrawActiveWidgetAtTheEnd AndAlso TypeOf oCurrentItem Is TabButton AndAlso CType(oCurrentItem, TabButton).IsActive Then
                         oSelectedWidget = oCurrentItem
                         Continue For
                     End If
