@@ -133,7 +133,7 @@ Namespace Widgets
 							szWidget = oWidget.GetPreferedSize(g)
 
 							'position child
-							oWidget.SetBoundsCore(Me.oPadding.Left, iY, Me.oBoundsWithoutPadding.Width, szWidget.Height, BoundsSpecified.All)
+							oWidget.SetBoundsCore(Me.oMargin.Left + Me.oPadding.Left, iY, Me.oBoundsWithoutPadding.Width, szWidget.Height, BoundsSpecified.All)
 
 							'move down
 							iY += szWidget.Height + Me.iItemSpacing
