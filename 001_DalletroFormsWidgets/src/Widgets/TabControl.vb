@@ -80,7 +80,8 @@ Public Class TabControl
     End Sub
 
     Protected Overrides Sub OnDrawBackground(ByVal e As PaintWidgetArgs)
-        ' Requires a page switcher to be set, since its Size is read here.
+        ' Draws nothing until a page switcher is set, since its Size is read here.
+        If oPageSwitcher Is Nothing Then Exit Sub
         Dim rCP As New Rectangle(New Point(oBoundsWithoutMargins.Left, oBoundsWithoutMargins.Top + 20), oPageSwitcher.Size)
         e.Renderer.DrawTabPageBackground(e.Graphics, rCP, CBool(IsInheritedEnabled))
     End Sub
@@ -121,9 +122,9 @@ Public Class TabControl
 
         OnDrawBackground(e)
 
-        ' Requires a page switcher. The switcher is painted before the bar, so the bar covers
+        ' Skipped without a page switcher. The switcher is painted before the bar, so the bar covers
         ' their one-pixel overlap. In design mode both are painted even when hidden.
-        If DesignMode Or oPageSwitcher.Visible Then
+        If oPageSwitcher IsNot Nothing AndAlso (DesignMode Or oPageSwitcher.Visible) Then
             oTransform = e.Graphics.Transform
             e.Graphics.TranslateTransform(oBounds.X, oBounds.Y)
             If e.ClipRectangle.IntersectsWith(oPageSwitcher.BoundsInSurface) Then
