@@ -114,9 +114,12 @@ Namespace Widgets
                         ' With no image set, the embedded "Images.progress_waiting.png" from the
                         ' WidgetBase assembly is loaded on every paint. It is drawn at its natural
                         ' size.
-                        Dim oTmp As Bitmap = Bitmap.FromStream(GetType(WidgetBase).Assembly.GetManifestResourceStream("Images.progress_waiting.png"))
+                        Using oStream As System.IO.Stream = GetType(WidgetBase).Assembly.GetManifestResourceStream("Images.progress_waiting.png")
+                            Using oTmp As Bitmap = Bitmap.FromStream(oStream)
 
-                        DrawImage(e.Graphics, oTmp, New Rectangle(Me.oImageBounds.Left, Me.oImageBounds.Top, oTmp.Width, oTmp.Height), Me.oImageAlign, Me.bEnabled)
+                                DrawImage(e.Graphics, oTmp, New Rectangle(Me.oImageBounds.Left, Me.oImageBounds.Top, oTmp.Width, oTmp.Height), Me.oImageAlign, Me.bEnabled)
+                            End Using
+                        End Using
                     Else
                         DrawImage(e.Graphics, Me.oImage, New Rectangle(Me.oImageBounds.Left, Me.oImageBounds.Top, Me.oImage.Width, Me.oImage.Height), Me.oImageAlign, Me.bEnabled)
                     End If
@@ -135,8 +138,11 @@ Namespace Widgets
                 Case ToolBarButtonDisplayStyle.ImageAndText
 
                     If Me.oImage Is Nothing Then
-                        Dim oImg As Bitmap = Bitmap.FromStream(GetType(WidgetBase).Assembly.GetManifestResourceStream("Images.progress_waiting.png"))
-                        DrawImage(e.Graphics, oImg, New Rectangle(Me.oImageBounds.Left, Me.oImageBounds.Top, oImg.Width, oImg.Height), Me.oImageAlign, Me.bEnabled)
+                        Using oStream As System.IO.Stream = GetType(WidgetBase).Assembly.GetManifestResourceStream("Images.progress_waiting.png")
+                            Using oImg As Bitmap = Bitmap.FromStream(oStream)
+                                DrawImage(e.Graphics, oImg, New Rectangle(Me.oImageBounds.Left, Me.oImageBounds.Top, oImg.Width, oImg.Height), Me.oImageAlign, Me.bEnabled)
+                            End Using
+                        End Using
                     Else
                         DrawImage(e.Graphics, Me.oImage, New Rectangle(Me.oImageBounds.Left, Me.oImageBounds.Top, Me.oImage.Width, Me.oImage.Height), Me.oImageAlign, Me.bEnabled)
                     End If
