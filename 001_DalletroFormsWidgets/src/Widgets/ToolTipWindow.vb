@@ -66,7 +66,9 @@ Namespace Widgets
             End If
 
             'get desired size
-            Me.Size = ToolkitManager.GetInstance.Renderer.GetToolTipDesiredSize(Me.CreateGraphics, Me.oTip)
+            Using oGraphics As Graphics = Me.CreateGraphics
+                Me.Size = ToolkitManager.GetInstance.Renderer.GetToolTipDesiredSize(oGraphics, Me.oTip)
+            End Using
             Me.Location = oPt
 
             Me.bLayoutNeededPrivate = True
