@@ -61,7 +61,9 @@ Namespace Widgets
             End Get
             Set(ByVal value As IToolkitRenderer)
                 ' Assigning a renderer here raises no RedrawNeeded.
+                If oRenderer IsNot Nothing Then RemoveHandler oRenderer.RedrawNeeded, AddressOf FireRedrawNeeded
                 oRenderer = value
+                If oRenderer IsNot Nothing Then AddHandler oRenderer.RedrawNeeded, AddressOf FireRedrawNeeded
             End Set
         End Property
 
