@@ -113,10 +113,13 @@ Namespace Widgets
         Public Sub RemoveRange(ByVal oItems As WidgetBase())
             bCanRaiseEvent = False
             Dim oWidget As WidgetBase
-            For Each oWidget In oItems
-                Me.Remove(oWidget)
-            Next
-            bCanRaiseEvent = True
+            Try
+                For Each oWidget In oItems
+                    Me.Remove(oWidget)
+                Next
+            Finally
+                bCanRaiseEvent = True
+            End Try
             RaiseEvent ContentChanged(Me, _
                 New System.ComponentModel.CollectionChangeEventArgs(System.ComponentModel.CollectionChangeAction.Refresh, Nothing))
         End Sub
