@@ -396,6 +396,17 @@ Public Class ContainedWidgetTests
         LayOut(oColours)
         Click(oPanel, 160, 18 + 5)
         Assert.Equal("green", oColours.SelectedValue)
+        ' Unbinding drops the list and its selection, and says so.
+        Dim iSourceChanges As Integer = 0
+        AddHandler oColours.DataSourceChanged, Sub(s, e) iSourceChanges += 1
+        oColours.DataSource = Nothing
+        Assert.Null(oColours.SelectedValue)
+        Assert.Equal(1, iSourceChanges)
+        ' Removing the selected last item takes it out of the selection.
+        oColours.Items.AddRange(New Object() {"red", "green"})
+        Click(oPanel, 160, 18 + 5)
+        oColours.Items.Remove("green")
+        Assert.Null(oColours.SelectedValue)
         oList.DrawMode = ListBoxDrawMode.OwnerDraw
         Dim oDrawn As New List(Of Object)
         AddHandler oList.DrawListItem, Sub(a) oDrawn.Add(a.Item)

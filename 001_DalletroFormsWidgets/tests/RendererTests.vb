@@ -95,7 +95,15 @@ Public Class RendererTests
             oTrendy.ColorTable = New TrendyBlueColorTable()
             Assert.Equal(2, iRedraws)
             Assert.Equal(New O2k7blueColorTable().ActiveInsideBorderColor.ToArgb(), fBorder())
+            ' A renderer set on the manager has its redraws passed on, the replaced one not.
+            Dim oOther As New Trendy()
+            ToolkitManager.GetInstance.Renderer = oOther
+            oOther.ColorTable = New TrendyBlackColorTable()
+            Assert.Equal(3, iRedraws)
+            oTrendy.ColorTable = New TrendyBlackColorTable()
+            Assert.Equal(3, iRedraws)
         Finally
+            ToolkitManager.GetInstance.Renderer = oTrendy
             RemoveHandler ToolkitManager.GetInstance.RedrawNeeded, fRedraw
             oTrendy.ColorTable = New TrendyBlueColorTable()
             oForm.Close()

@@ -81,6 +81,10 @@ Public Class RibbonTests
             Assert.Equal(New Rectangle(0, 0, 731, 140), oRibbon.Bounds)
             oRibbon.QatPosition = QatPosition.Below
             Assert.Equal(165, oSurface.Height)
+            ' Taken off the surface, the ribbon no longer sizes it.
+            oSurface.MainContainer = Nothing
+            oRibbon.QatPosition = QatPosition.TitleBar
+            Assert.Equal(165, oSurface.Height)
         End Using
     End Sub
 
@@ -557,6 +561,9 @@ Public Class RibbonTests
         Assert.Null(oClicked)
         Click(oMenu, New Point(oMenu.Left + oList.Left + 20, oMenu.Top + oList.Top + oItems(0).Top + 9))
         Assert.Equal("c:\doc2.ext", oClicked.FileName)
+        ' Without a collection the list holds no items.
+        oList.Documents = Nothing
+        Assert.Empty(oList.Children.Cast(Of WidgetBase).OfType(Of RecentDocItem))
     End Sub
     <Fact>
     Public Sub RibbonComboBoxArrowStripAndItems()

@@ -307,7 +307,11 @@ Public Class SurfaceAndSimpleWidgetTests
         LayOut(oLabel)
         Dim oText As Size = Windows.Forms.TextRenderer.MeasureText("Name", oTextFont)
         ' AutoSize: the image before the text, and the padding of 2 on each side.
-        Assert.Equal(New Rectangle(10, 20, 16 + oText.Width + 4, Math.Max(16, oText.Height) + 4), oLabel.Bounds)
+        Dim oMeasured As New Rectangle(10, 20, 16 + oText.Width + 4, Math.Max(16, oText.Height) + 4)
+        Assert.Equal(oMeasured, oLabel.Bounds)
+        ' A size set from outside is ignored while AutoSize is on.
+        oLabel.Size = New Size(300, 50)
+        Assert.Equal(oMeasured, oLabel.Bounds)
         Dim iImageTop As Integer = 22 + (oLabel.Bounds.Height - 4 - 16) \ 2
         Using oBitmap As Bitmap = PaintOn(oLabel, 200, 100)
             Assert.Equal(16 * 16, CountPixels(oBitmap, New Rectangle(12, iImageTop, 16, 16), Function(c) c.ToArgb() = Color.Red.ToArgb()))
