@@ -46,14 +46,14 @@ Namespace Rendering
                 End Using
                 ' Alpha 100 of 255 lets the fill show through as a soft inner highlight. It is
                 ' drawn after the fill so the fill does not cover it.
-                Using v As New Pen(Color.FromArgb(100, Color.White))
-                    g.DrawRectangle(v, oTempRect)
+                Using oHighlightPen As New Pen(Color.FromArgb(100, Color.White))
+                    g.DrawRectangle(oHighlightPen, oTempRect)
                 End Using
                 ' The rounded border goes last, on the outer rectangle, so it sits over both the
                 ' fill and the highlight.
-                Using V1 As New Pen(oColorTable.CaptionButtonBorderColor)
+                Using oFramePen As New Pen(oColorTable.CaptionButtonBorderColor)
                     Using oPath As Drawing2D.GraphicsPath = Dalletro.Forms.Common.DrawingHelpers.GetRoundedRectPath(oRect, 2)
-                        g.DrawPath(V1, oPath)
+                        g.DrawPath(oFramePen, oPath)
                     End Using
                 End Using
             ElseIf (oButton.IsHot()) Then
@@ -68,13 +68,13 @@ Namespace Rendering
                     oBrush.Blend = oBlend
                     g.FillRectangle(oBrush, oRect)
                 End Using
-                Using v As New Pen(Color.FromArgb(100, Color.White))
-                    g.DrawRectangle(v, oTempRect)
+                Using oHighlightPen As New Pen(Color.FromArgb(100, Color.White))
+                    g.DrawRectangle(oHighlightPen, oTempRect)
                 End Using
 
-                Using V1 As New Pen(oColorTable.CaptionButtonBorderColor)
+                Using oFramePen As New Pen(oColorTable.CaptionButtonBorderColor)
                     Using oPath As Drawing2D.GraphicsPath = Dalletro.Forms.Common.DrawingHelpers.GetRoundedRectPath(oRect, 2)
-                        g.DrawPath(V1, oPath)
+                        g.DrawPath(oFramePen, oPath)
                     End Using
                 End Using
             End If
@@ -86,62 +86,62 @@ Namespace Rendering
             oPoint.Offset(5, 6)
             ' One pen serves every glyph. A type that matches no case draws no glyph, leaving only
             ' the background.
-            Using v As New Pen(oColorTable.CaptionButtonGlyphColor)
+            Using oGlyphPen As New Pen(oColorTable.CaptionButtonGlyphColor)
                 Select Case oType
                     Case DalletroForm.TitleBarButtonType.Minimize
 
                         ' Three stacked 9-pixel lines form a bar 3 pixels thick along the bottom
                         ' of the glyph area, rows 6 to 8.
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 8, oPoint.X + 8, oPoint.Y + 8)
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 7, oPoint.X + 8, oPoint.Y + 7)
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 6, oPoint.X + 8, oPoint.Y + 6)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 8, oPoint.X + 8, oPoint.Y + 8)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 7, oPoint.X + 8, oPoint.Y + 7)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 6, oPoint.X + 8, oPoint.Y + 6)
 
                     Case DalletroForm.TitleBarButtonType.Maximize
 
                         ' Outline of an 11 by 9 window from (0,0) to (10,8).
-                        g.DrawLine(v, oPoint.X, oPoint.Y, oPoint.X + 10, oPoint.Y)
-                        g.DrawLine(v, oPoint.X + 10, oPoint.Y, oPoint.X + 10, oPoint.Y + 8)
-                        g.DrawLine(v, oPoint.X + 10, oPoint.Y + 8, oPoint.X, oPoint.Y + 8)
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 8, oPoint.X, oPoint.Y)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y, oPoint.X + 10, oPoint.Y)
+                        g.DrawLine(oGlyphPen, oPoint.X + 10, oPoint.Y, oPoint.X + 10, oPoint.Y + 8)
+                        g.DrawLine(oGlyphPen, oPoint.X + 10, oPoint.Y + 8, oPoint.X, oPoint.Y + 8)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 8, oPoint.X, oPoint.Y)
 
                         ' Rows 1 and 2 thicken the top edge to 3 pixels to mark the window's title
                         ' bar.
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 1, oPoint.X + 10, oPoint.Y + 1)
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 2, oPoint.X + 10, oPoint.Y + 2)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 1, oPoint.X + 10, oPoint.Y + 1)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 2, oPoint.X + 10, oPoint.Y + 2)
 
 
                     Case DalletroForm.TitleBarButtonType.Close
 
                         ' Each diagonal is repeated at x+1 and x+2, giving strokes 3 pixels wide.
                         ' The cross spans 11 by 9 pixels.
-                        g.DrawLine(v, oPoint.X, oPoint.Y, oPoint.X + 8, oPoint.Y + 8)
-                        g.DrawLine(v, oPoint.X + 1, oPoint.Y, oPoint.X + 9, oPoint.Y + 8)
-                        g.DrawLine(v, oPoint.X + 2, oPoint.Y, oPoint.X + 10, oPoint.Y + 8)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y, oPoint.X + 8, oPoint.Y + 8)
+                        g.DrawLine(oGlyphPen, oPoint.X + 1, oPoint.Y, oPoint.X + 9, oPoint.Y + 8)
+                        g.DrawLine(oGlyphPen, oPoint.X + 2, oPoint.Y, oPoint.X + 10, oPoint.Y + 8)
 
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 8, oPoint.X + 8, oPoint.Y)
-                        g.DrawLine(v, oPoint.X + 1, oPoint.Y + 8, oPoint.X + 9, oPoint.Y)
-                        g.DrawLine(v, oPoint.X + 2, oPoint.Y + 8, oPoint.X + 10, oPoint.Y)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 8, oPoint.X + 8, oPoint.Y)
+                        g.DrawLine(oGlyphPen, oPoint.X + 1, oPoint.Y + 8, oPoint.X + 9, oPoint.Y)
+                        g.DrawLine(oGlyphPen, oPoint.X + 2, oPoint.Y + 8, oPoint.X + 10, oPoint.Y)
 
 
                     Case DalletroForm.TitleBarButtonType.Restore
 
                         ' The front window is outlined from (0,2) to (6,7), with rows 2 and 3
                         ' forming a 2-pixel top edge.
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 2, oPoint.X + 6, oPoint.Y + 2)
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 3, oPoint.X + 6, oPoint.Y + 3)
-                        g.DrawLine(v, oPoint.X + 6, oPoint.Y + 2, oPoint.X + 6, oPoint.Y + 7)
-                        g.DrawLine(v, oPoint.X + 6, oPoint.Y + 7, oPoint.X, oPoint.Y + 7)
-                        g.DrawLine(v, oPoint.X, oPoint.Y + 7, oPoint.X, oPoint.Y + 2)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 2, oPoint.X + 6, oPoint.Y + 2)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 3, oPoint.X + 6, oPoint.Y + 3)
+                        g.DrawLine(oGlyphPen, oPoint.X + 6, oPoint.Y + 2, oPoint.X + 6, oPoint.Y + 7)
+                        g.DrawLine(oGlyphPen, oPoint.X + 6, oPoint.Y + 7, oPoint.X, oPoint.Y + 7)
+                        g.DrawLine(oGlyphPen, oPoint.X, oPoint.Y + 7, oPoint.X, oPoint.Y + 2)
 
                         ' The back window is drawn up and to the right, with its top edge on rows
                         ' -1 and 0 from x+2 to x+8. Its left side stops at row 2 and its bottom is
                         ' only the stub from x+6 to x+8. It never crosses the front window, so it
                         ' appears to sit behind it.
-                        g.DrawLine(v, oPoint.X + 2, oPoint.Y - 1, oPoint.X + 8, oPoint.Y - 1)
-                        g.DrawLine(v, oPoint.X + 2, oPoint.Y, oPoint.X + 8, oPoint.Y)
-                        g.DrawLine(v, oPoint.X + 8, oPoint.Y - 1, oPoint.X + 8, oPoint.Y + 4)
-                        g.DrawLine(v, oPoint.X + 6, oPoint.Y + 4, oPoint.X + 8, oPoint.Y + 4)
-                        g.DrawLine(v, oPoint.X + 2, oPoint.Y - 1, oPoint.X + 2, oPoint.Y + 2)
+                        g.DrawLine(oGlyphPen, oPoint.X + 2, oPoint.Y - 1, oPoint.X + 8, oPoint.Y - 1)
+                        g.DrawLine(oGlyphPen, oPoint.X + 2, oPoint.Y, oPoint.X + 8, oPoint.Y)
+                        g.DrawLine(oGlyphPen, oPoint.X + 8, oPoint.Y - 1, oPoint.X + 8, oPoint.Y + 4)
+                        g.DrawLine(oGlyphPen, oPoint.X + 6, oPoint.Y + 4, oPoint.X + 8, oPoint.Y + 4)
+                        g.DrawLine(oGlyphPen, oPoint.X + 2, oPoint.Y - 1, oPoint.X + 2, oPoint.Y + 2)
 
 
                 End Select
