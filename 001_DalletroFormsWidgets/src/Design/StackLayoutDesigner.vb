@@ -35,11 +35,11 @@ Class StackLayoutDesigner
         Dim origin As Point = oWidget.BoundsInSurface.Location
         pt = Me.oWidget.HostSurface.PointToClient(pt)
         pt.Offset(-origin.X, -origin.Y)
-        Dim w2 As Widgets.WidgetBase
-        w2 = GetHoverOnWidget(pt)
+        Dim oHoverWidget As Widgets.WidgetBase
+        oHoverWidget = GetHoverOnWidget(pt)
         ' Repaints only when the hover target changes, not on every drag-over event.
-        If w2 IsNot dropTargetW Then
-            dropTargetW = w2
+        If oHoverWidget IsNot dropTargetW Then
+            dropTargetW = oHoverWidget
             oWidget.Invalidate()
         End If
     End Sub

@@ -274,18 +274,18 @@ Partial Public Class Trendy
             Case RibbonGroupDisplayMode.Collapsed
                 ' The 30 px glyph box is centered in Bounds. The / gives a Double that CInt rounds
                 ' to even, so a width of 61 gives (61 - 30) / 2 = 15.5 and an offset of 16.
-                Dim rcGlpyhbox As New Rectangle(CInt(oGroup.Bounds.Left + (oGroup.Bounds.Width - 30) / 2), oGroup.Bounds.Top + 7, 30, 30)
+                Dim rcGlyphBox As New Rectangle(CInt(oGroup.Bounds.Left + (oGroup.Bounds.Width - 30) / 2), oGroup.Bounds.Top + 7, 30, 30)
                 '可以绘制完整的圆角矩形
                 g.SmoothingMode = SmoothingMode.AntiAlias
-                Using ptGlyph As GraphicsPath = DrawingHelpers.GetRoundedRectPath(rcGlpyhbox, 4)
+                Using ptGlyph As GraphicsPath = DrawingHelpers.GetRoundedRectPath(rcGlyphBox, 4)
                     g.DrawPath(oBorderPen, ptGlyph)
                 End Using
                 g.SmoothingMode = SmoothingMode.HighSpeed
 
                 ' Cutting 6 px from the height centers the image in the upper 24 px of the box.
-                rcGlpyhbox.Height -= 6
+                rcGlyphBox.Height -= 6
                 If oGroup.Image IsNot Nothing Then
-                    DrawingHelpers.DrawImage(g, oGroup.Image, rcGlpyhbox, ContentAlignment.MiddleCenter, oGroup.Enabled)
+                    DrawingHelpers.DrawImage(g, oGroup.Image, rcGlyphBox, ContentAlignment.MiddleCenter, oGroup.Enabled)
                 End If
                 ' The caption sits below the 30 px box, starting 40 px from the top.
                 TextRenderer.DrawText(g, oGroup.Text, oGroup.Font, New Rectangle(oGroup.Bounds.Left + 2, oGroup.Bounds.Top + 40, oGroup.Bounds.Width, 20), _

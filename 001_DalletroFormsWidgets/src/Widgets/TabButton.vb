@@ -113,13 +113,13 @@ Public Class TabButton
             Case TabButtonStyle.Square
                 Return MyBase.GetPreferedSize(g)
             Case TabButtonStyle.VisualStudioStyle
-                Dim w1 As Integer
-                w1 = TextRenderer.MeasureText(Text, Font).Width
+                Dim iWidth As Integer
+                iWidth = TextRenderer.MeasureText(Text, Font).Width
                 If Image IsNot Nothing Then
-                    w1 = w1 + Image.Width
-                    w1 = w1 + 2
+                    iWidth = iWidth + Image.Width
+                    iWidth = iWidth + 2
                 End If
-                Return New Size(w1 + 25, 24)
+                Return New Size(iWidth + 25, 24)
         End Select
 
     End Function

@@ -81,12 +81,12 @@ Namespace Widgets.Ribbon
             End Get
         End Property
 
-        Private Function IsPointInRange(ByVal point1 As System.Drawing.Point, ByVal point2 As System.Drawing.Point, ByVal circleRadiusSquare As Integer) As Object
+        Private Function IsPointInRange(ByVal oPoint As System.Drawing.Point, ByVal oCentre As System.Drawing.Point, ByVal iRadius As Integer) As Object
 
             ' Squared distances are compared, so no square root is taken. With the 20 passed from
             ' GetHitTestTranslated the threshold is 400; a point 10 px right of and 10 px below
             ' the centre gives 100 + 100 = 200 and counts as inside.
-            Return ((point1.X - point2.X) * (point1.X - point2.X)) + ((point1.Y - point2.Y) * (point1.Y - point2.Y)) < circleRadiusSquare * circleRadiusSquare
+            Return ((oPoint.X - oCentre.X) * (oPoint.X - oCentre.X)) + ((oPoint.Y - oCentre.Y) * (oPoint.Y - oCentre.Y)) < iRadius * iRadius
         End Function
 
         ''' <see cref="WidgetBase.GetHitTestTranslated">GetHitTestTranslated</see>
