@@ -168,11 +168,11 @@ Namespace Widgets.Ribbon
             Select Case Me.eDisplayMode
                 Case RibbonGroupDisplayMode.Large
                     If oChildren.Count > 1 Then
-                        Dim Size1 = MyBase.GetPreferedSize(g)
+                        Dim oPreferedSize = MyBase.GetPreferedSize(g)
                         If bIsPopupCopy Then
-                            Return New Size(Size1.Width, 83)
+                            Return New Size(oPreferedSize.Width, 83)
                         Else
-                            Return New Size(Size1.Width, 82)
+                            Return New Size(oPreferedSize.Width, 82)
                         End If
                     Else
                         Return New Size(20, 82)
@@ -205,8 +205,8 @@ Namespace Widgets.Ribbon
             End If
             AddHandler Me.oPopupSurface.Closing, New PopupHostSurface.ClosingEventHandler(AddressOf OnPopupClosing)
             Me.oPopupSurface.Size = New Size(10, 10)
-            Dim rectangle1 As Rectangle = BoundsInSurface
-            Me.oPopupSurface.Location = oSurface.PointToScreen(New Point(rectangle1.Left + MyBase.oMargin.Left, rectangle1.Bottom - MyBase.oMargin.Bottom))
+            Dim oSurfaceBounds As Rectangle = BoundsInSurface
+            Me.oPopupSurface.Location = oSurface.PointToScreen(New Point(oSurfaceBounds.Left + MyBase.oMargin.Left, oSurfaceBounds.Bottom - MyBase.oMargin.Bottom))
             Me.oPopupSurface.ShowAnimated(PopupAnimationEffect.FadeIn, True, IntPtr.Zero)
             Invalidate()
         End Sub
@@ -237,8 +237,8 @@ Namespace Widgets.Ribbon
             Select Case eMode
                 Case RibbonGroupDisplayMode.Large
                     If oChildren.Count > 1 Then
-                        Dim size1 = MyBase.GetPreferedSize(g)
-                        Return size1.Width - iItemSpacing
+                        Dim oPreferedSize = MyBase.GetPreferedSize(g)
+                        Return oPreferedSize.Width - iItemSpacing
                     Else
                         If Me.oPopupGroup Is Nothing Then
                             Return 20
@@ -529,16 +529,13 @@ Namespace Widgets.Ribbon
         End Sub
 
         Private Sub OnScrollArrowClicked(ByVal bDown As Boolean)
-            Dim ScollAnimation As AnimationBase
             If bDown Then
                 ' The animation moves iYOffset by one row, which is button height + 1, the same
                 ' row step InternalLayout uses.
-                ScollAnimation = New ScrollAnimation(Me, Me, AnimationEvent.ScrollDown, 5, iYOffset, iYOffset + (oButtonSize.Height + 1))
-                ToolkitManager.GetInstance.Renderer.AnimationManager.AddAnimation(ScollAnimation)
+                ToolkitManager.GetInstance.Renderer.AnimationManager.AddAnimation(New ScrollAnimation(Me, Me, AnimationEvent.ScrollDown, 5, iYOffset, iYOffset + (oButtonSize.Height + 1)))
                 MyBase.oVScroll.Value -= 57
             Else
-                ScollAnimation = New ScrollAnimation(Me, Me, AnimationEvent.ScrollUp, 5, iYOffset, iYOffset - (oButtonSize.Height + 1))
-                ToolkitManager.GetInstance.Renderer.AnimationManager.AddAnimation(ScollAnimation)
+                ToolkitManager.GetInstance.Renderer.AnimationManager.AddAnimation(New ScrollAnimation(Me, Me, AnimationEvent.ScrollUp, 5, iYOffset, iYOffset - (oButtonSize.Height + 1)))
                 MyBase.oVScroll.Value += 57
             End If
         End Sub
