@@ -162,11 +162,8 @@ Public Class ListBox
         Set(ByVal value As Object)
             If (oDataSource IsNot value) Then
                 If (value Is Nothing) Then
-                    If (oDataManager IsNot Nothing) Then
-                        RemoveHandler oDataManager.ListChanged, AddressOf OnListChanged
-                        RemoveHandler oDataManager.PositionChanged, AddressOf OnPositionChanged
-                        oDataManager = Nothing
-                    End If
+                    UnhookDataManager()
+                    oDataManager = Nothing
                     oDataSource = Nothing
                     bIsDataBound = False
                     oSelectedIndices.Clear()
@@ -315,10 +312,7 @@ Public Class ListBox
         ' manager no longer call back into a disposed list box.
         RemoveHandler oItems.ContentChanged, AddressOf ListChanged
         RemoveHandler oVScrollBar.ValueChanged, AddressOf OnVScroll
-        If (oDataManager IsNot Nothing) Then
-            RemoveHandler oDataManager.ListChanged, AddressOf OnListChanged
-            RemoveHandler oDataManager.PositionChanged, AddressOf OnPositionChanged
-        End If
+        UnhookDataManager()
     End Sub
 
     ''' <summary>
@@ -684,6 +678,16 @@ Public Class ListBox
     End Sub
 
     ''' <summary>
+    ''' Detaches the list box from the current currency manager, if there is one.
+    ''' </summary>
+    Private Sub UnhookDataManager()
+        If (oDataManager IsNot Nothing) Then
+            RemoveHandler oDataManager.ListChanged, AddressOf OnListChanged
+            RemoveHandler oDataManager.PositionChanged, AddressOf OnPositionChanged
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Updates the Data binding for the list box
     ''' </summary>
     Protected Sub UpdateDataBinding()
@@ -703,10 +707,7 @@ Public Class ListBox
             ' Handlers are moved only when the manager changes, so the same manager is never
             ' subscribed twice.
             If (oDataManager IsNot oNewDataManager) Then
-                If (oDataManager IsNot Nothing) Then
-                    RemoveHandler oDataManager.ListChanged, AddressOf OnListChanged
-                    RemoveHandler oDataManager.PositionChanged, AddressOf OnPositionChanged
-                End If
+                UnhookDataManager()
                 oDataManager = oNewDataManager
                 If (oDataManager IsNot Nothing) Then
                     AddHandler oDataManager.ListChanged, AddressOf OnListChanged
