@@ -158,6 +158,25 @@ Public Class ContainedWidgetTests
             oField.Text = "hi"
             Type(oField, "!")
             Assert.Equal("hi!", oField.Text)
+            ' Enter and Ctrl+Enter put no line break in the single-line field.
+            Type(oField, vbCr & vbLf)
+            Assert.Equal("hi!", oField.Text)
+            ' Dragged right and then back left past the press, the selection runs from the pointer
+            ' to the press.
+            oField.Text = "hello world"
+            oField.OnMouseDown(MouseAt(oRect.Left + 30, oRect.Top + 5))
+            oField.OnMouseMove(MouseAt(oRect.Right - 5, oRect.Top + 5))
+            oField.OnMouseMove(MouseAt(oRect.Left, oRect.Top + 5))
+            Type(oField, "X")
+            Assert.StartsWith("X", oField.Text)
+            Assert.EndsWith(oField.Text.Substring(1), "hello world")
+            ' In a field scrolled to its end, a click at the right edge puts the caret at the end.
+            oField.Text = ""
+            Type(oField, New String("w"c, 80))
+            PaintOn(oField, oField.Width, oField.Height).Dispose()
+            oField.OnMouseDown(MouseAt(oRect.Right - 3, oRect.Top + 5))
+            Type(oField, "|")
+            Assert.True(oField.Text.IndexOf("|"c) >= 78, oField.Text.IndexOf("|"c).ToString())
             ' The designer's ForeColor = Color.Empty still draws the text in black.
             oField.Text = "Widgets now"
             oField.ForeColor = Color.Empty

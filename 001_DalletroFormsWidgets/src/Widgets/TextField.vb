@@ -100,10 +100,13 @@ Namespace Widgets
             End Get
             Set(ByVal Value As String)
                 If Value <> oBuffer.AllText Then
-                    ' The selection is dropped and the caret goes to the end of the new text.
+                    ' The selection is dropped, the scroll is reset and the caret goes to the end of
+                    ' the new text, which the next paint brings into view.
                     oBuffer.SetText(Value)
                     oSelection.Lenght = 0
                     oCaret.Position = oBuffer.Length
+                    iOffset = 0
+                    bNeedCaretVisibility = True
                     Invalidate()
                 End If
             End Set
@@ -178,7 +181,7 @@ Namespace Widgets
             Dim oP As Point = TranslateMouse(oPt)
             ' Brings the point into text space: the margin, the 2px text inset and the scroll
             ' offset, matching the origin DrawText uses.
-            oP.X -= (oMargin.Left + 2 + iOffset)
+            oP.X -= (oMargin.Left + 2 - iOffset)
             Dim iResult As Integer = 0
             Dim iMeasuredWidth As Integer = 0
             Using g As Graphics = oSurface.Graphics
@@ -260,8 +263,8 @@ Namespace Widgets
                         End If
                     ElseIf iSelectionDirection = SelectionDirection.Right Then
                         ' While dragging right, Start stays fixed and the length follows the
-                        ' mouse. Crossing left of Start only flips the direction; the selection
-                        ' changes on the next move.
+                        ' mouse. Crossing left of Start flips the direction: the anchor becomes
+                        ' SelectionEnd, the fixed end, and Start follows the mouse.
                         If iPos >= oSelection.Start Then
                             oSelection.Lenght = iPos - oSelection.Start
                             oCaret.Position = iPos
@@ -269,6 +272,11 @@ Namespace Widgets
                             Invalidate()
                         Else
                             iSelectionDirection = SelectionDirection.Left
+                            oSelection.Lenght = oSelection.Start - iPos
+                            oSelection.Start = iPos
+                            oCaret.Position = iPos
+                            bNeedCaretVisibility = True
+                            Invalidate()
                         End If
                     End If
                 End If
@@ -373,12 +381,12 @@ Namespace Widgets
         End Function
 
         Protected Friend Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
-            ' Control characters, such as Backspace and the codes produced by Ctrl shortcuts, fail
-            ' every test here. Those keys are handled in OnKeyDown.
+            ' Most control characters, such as Backspace and the codes produced by Ctrl shortcuts,
+            ' fail every test here. Those keys are handled in OnKeyDown.
             If Char.IsLetterOrDigit(e.KeyChar) Or Char.IsPunctuation(e.KeyChar) Or Char.IsSymbol(e.KeyChar) Or Char.IsWhiteSpace(e.KeyChar) Then
-                ' Tab passes the whitespace test, so it is excluded explicitly to keep it out of
-                ' the buffer.
-                If Not e.KeyChar = Chr(9) Then ' Handled by form
+                ' Tab, Enter and Ctrl+Enter pass the whitespace test, so control characters are
+                ' excluded explicitly to keep them out of the single-line buffer.
+                If Not Char.IsControl(e.KeyChar) Then ' Handled by form
                     PlaceChar(e)
                     bNeedCaretVisibility = True
                 End If
