@@ -349,6 +349,12 @@ Public Class SurfaceAndSimpleWidgetTests
         Assert.Equal(1, iClicks)
         oMain.OnMouseMove(MouseAt(150, 80, MouseButtons.None))
         Assert.Equal(AnimationEvent.FromHot, DirectCast(oButton.CurrentAnimation, FadeAnimation).AnimationSource)
+        ' A state set from code raises StateChanged once per change.
+        Dim iChanges As Integer = 0
+        AddHandler oButton.StateChanged, Sub(s, e) iChanges += 1
+        oButton.State = WidgetState.Pressed
+        oButton.State = WidgetState.Pressed
+        Assert.Equal(1, iChanges)
     End Sub
 
     <Fact>
@@ -495,6 +501,17 @@ Public Class SurfaceAndSimpleWidgetTests
         Assert.Equal(New Size(100, 50), oLabel.Size)
     End Sub
 
+    Private Class DragProbe
+        Inherits Button
+        Public ReadOnly colSeen As New List(Of String)
+        Protected Overrides Sub OnMouseDragBegin(ByVal oPt As Point)
+            colSeen.Add("begin " & oPt.X)
+        End Sub
+        Protected Overrides Sub OnMouseDragMove(ByVal oPt As Point)
+            colSeen.Add("move " & oPt.X)
+        End Sub
+    End Class
+
     <Fact>
     Public Sub MouseRoutingRules()
         Dim oButton As New Button()
@@ -520,5 +537,23 @@ Public Class SurfaceAndSimpleWidgetTests
         oMain.Enabled = False
         oMain.OnMouseDown(MouseAt(20, 15))
         Assert.Equal(New String() {"down", "move 180", "up 180", "wheel"}, oSeen.ToArray())
+        ' A removed child, hovered or active, gets no more of the container's mouse.
+        oMain.Enabled = True
+        oMain.OnMouseMove(MouseAt(20, 15, MouseButtons.None))
+        oMain.ActiveWidget = oButton
+        oMain.Children.Remove(oButton)
+        oMain.OnMouseDown(MouseAt(20, 15))
+        Assert.Equal("move 20", oSeen.Last())
+        Assert.Null(oMain.ActiveWidget)
+        ' A drag begins once the pointer leaves the drag size, and each move reports the pointer.
+        Dim oDrag As New DragProbe()
+        oMain.Children.Add(oDrag)
+        oDrag.SetBounds(100, 40, 80, 20, Windows.Forms.BoundsSpecified.All)
+        oMain.OnMouseDown(MouseAt(110, 45))
+        oMain.OnMouseMove(MouseAt(111, 45))
+        oMain.OnMouseMove(MouseAt(130, 45))
+        oMain.OnMouseMove(MouseAt(140, 45))
+        oMain.OnMouseUp(MouseAt(140, 45))
+        Assert.Equal(New String() {"begin 110", "move 130", "move 140"}, oDrag.colSeen.ToArray())
     End Sub
 End Class

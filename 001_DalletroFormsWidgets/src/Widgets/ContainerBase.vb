@@ -24,7 +24,7 @@ Public Class ContainerBase
     ''' oCurrentItem is the child that receives forwarded mouse events; hover, mouse down and double
     ''' click change it.
     ''' </summary>
-    Protected oCurrentItem, oActiveWidget As WidgetBase
+    Protected Friend oCurrentItem, oActiveWidget As WidgetBase
     Protected bLayoutSuspended As Boolean
     Protected oScrollableAreaBounds As Drawing.Rectangle
     Protected iXOffset, iYOffset As Integer

@@ -314,6 +314,7 @@ Partial Public MustInherit Class WidgetBase
 			If oState <> value Then
 				oState = value
 				Invalidate
+				RaiseStateChanged()
 			End If
 		End Set
 	End Property
@@ -1095,7 +1096,7 @@ Partial Public MustInherit Class WidgetBase
 			Return
 		End If
 		Dim oLocation As Point = Me.BoundsInSurface.Location
-		oRect.Offset(-oLocation.X, -oLocation.Y)
+		oRect.Offset(oLocation.X, oLocation.Y)
 		oSurface.Invalidate(oRect)
 	End Sub
 
@@ -1278,16 +1279,16 @@ Partial Public MustInherit Class WidgetBase
 	''' <param name="e">The event data.</param>
 	Protected Friend Overridable Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
 		Dim dragSize As Size
-		If e.Button <> MouseButtons.None Then
+		If e.Button <> MouseButtons.None AndAlso Not bIsDragging Then
 			dragSize = SystemInformation.DragSize
-			If dragSize.Width > Math.Abs(oMouseDownLocation.X - e.X) Or _
-			dragSize.Height > Math.Abs(oMouseDownLocation.Y - e.Y) Then
+			If dragSize.Width < Math.Abs(oMouseDownLocation.X - e.X) Or _
+			dragSize.Height < Math.Abs(oMouseDownLocation.Y - e.Y) Then
 				OnMouseDragBegin(oMouseDownLocation)
 				bIsDragging = True
 			End If
 		End If
 		If bIsDragging Then
-			OnMouseDragMove(oMouseDownLocation)
+			OnMouseDragMove(e.Location)
 		End If
 		' Hot state starts on the first mouse move, not in OnMouseEnter. The tooltip is requested
 		' only after the state has changed to Hot.

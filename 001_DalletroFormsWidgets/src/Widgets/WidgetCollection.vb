@@ -86,6 +86,9 @@ Namespace Widgets
 
         Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
             MyBase.OnRemoveComplete(index, value)
+            ' A removed child no longer takes the container's mouse events or stays its active one.
+            If oRelatedWidget.oCurrentItem Is value Then oRelatedWidget.oCurrentItem = Nothing
+            If oRelatedWidget.oActiveWidget Is value Then oRelatedWidget.oActiveWidget = Nothing
             ' Removed widgets get OnPostRender, mirroring the OnPreRender call made on insert.
             CType(value, WidgetBase).OnPostRender()
             ' Remove events carry the former index as their element, while Add events carry the
