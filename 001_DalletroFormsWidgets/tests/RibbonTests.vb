@@ -279,6 +279,14 @@ Public Class RibbonTests
         oGallery.SetBoundsCore(150, 0, 236, 60, Windows.Forms.BoundsSpecified.All)
         LayOut(oGallery)
         Assert.Equal(oAt.X, oButtons(3).Left)
+        ' A gallery taller than its content does not scroll either way.
+        oGallery.SetBoundsCore(0, 0, 236, 400, Windows.Forms.BoundsSpecified.All)
+        LayOut(oGallery)
+        Dim iScrolls As Integer = 0
+        AddHandler DirectCast(oBar, GalleryVScrollBar).ValueChanged, Sub() iScrolls += 1
+        oGallery.OnMouseWheel(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.None, 0, 10, 10, 120))
+        oGallery.OnMouseWheel(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.None, 0, 10, 10, -120))
+        Assert.Equal(0, iScrolls)
     End Sub
 
     <Fact>

@@ -195,7 +195,7 @@ Namespace Widgets
                 If iValue + iAmount < GetRealMax() Then
                     Value += iAmount
                 Else
-                    Value = GetRealMax()
+                    Value = Math.Max(GetRealMax(), iMinimum)
                 End If
             End If
         End Sub

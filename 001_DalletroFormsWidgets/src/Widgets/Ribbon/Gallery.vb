@@ -210,9 +210,9 @@ Namespace Widgets.Ribbon
                 Me.oVScroll.Value = 0
             End If
             ' The value is clamped so the last page stays filled. With a maximum of 300 and a
-            ' height of 60, the value is at most 240.
+            ' height of 60, the value is at most 240; content shorter than the height gives 0.
             If Me.oVScroll.Value > _Max - Me.oVScroll.LargeChange Then
-                Me.oVScroll.Value = _Max - Me.oVScroll.LargeChange
+                Me.oVScroll.Value = Math.Max(0, _Max - Me.oVScroll.LargeChange)
             End If
             Me.oVScroll.Maximum = _Max
         End Sub
